@@ -1,0 +1,8 @@
+Public Class MySearchBar
+    Inherits Panel
+
+    Public Sub New()
+
+    End Sub
+
+End Class
