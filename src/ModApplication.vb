@@ -280,7 +280,7 @@ Module ModApplication
     Public Function GetDateImage() As Bitmap 'returns image of today's date
         ' Day gives 1 to 31, selecting resources "calendar1" to "calendar31"; GetObject returns
         ' Nothing when a name is missing.
-        Dim str As String = Day(Now)
+        Dim str As String = DateAndTime.Day(Now)
         Return My.Resources.ResourceManager.GetObject("calendar" & str)
     End Function
 

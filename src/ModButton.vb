@@ -51,7 +51,6 @@ Module ModButton
         If Validated = True Then
             ' Runs on every validated click, even when the name matches no case below.
             LoadArrays()
-            l()
             Select Case Name
                 Case "Launch"
                     Process.Start(Application.StartupPath & "\Resources\Launcher.exe")
@@ -109,7 +108,7 @@ Module ModButton
                 If Text.tag = "datebox" Then
                     ' Picks a resource named after the day of the month, such as "calendar17" on
                     ' the 17th, so one image is needed for each day from 1 to 31.
-                    Dim i = CType(My.Resources.ResourceManager.GetObject("calendar" & Day(Now)), Bitmap)
+                    Dim i = CType(My.Resources.ResourceManager.GetObject("calendar" & DateAndTime.Day(Now)), Bitmap)
                     i = TrimImage(i, 0, 0, 0, 6) '----Trim off unwanted border
                     i = PadImage(i, 0, 3, 1, 3) '-----Pad image with transparent border
                     Button.BackgroundImageLayout = ImageLayout.Zoom '----Stretch image to fill space

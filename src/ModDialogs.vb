@@ -333,7 +333,7 @@ Module ModDialogs
         Dim Button As New MyDialogButton
         Dim Image As Bitmap
 
-        Image = My.Resources.ResourceManager.GetObject("calendar" & Day(Now))
+        Image = My.Resources.ResourceManager.GetObject("calendar" & DateAndTime.Day(Now))
         If Image.Height > 16 Then
             Image = TrimImage(Image, 2, 0, 2, 8)
         End If

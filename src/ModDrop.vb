@@ -42,7 +42,7 @@ Module ModDrop
             Sql = Combo.Sql
             ' Every "View.KeyId" token, matched case-insensitively, becomes the view's KeyId. For
             ' example, "ParentId = View.KeyId" with KeyId 42 gives "ParentId = 42".
-            Sql = Replace(Sql, "View.KeyId", CStr(myView.KeyId), 1, -1, vbText)
+            Sql = Replace(Sql, "View.KeyId", CStr(myView.KeyId), 1, -1, vbTextCompare)
 
             DataAdapt = New SqlDataAdapter(Sql, AdoNet)
             DataAdapt.Fill(TableData, "Table")
@@ -186,7 +186,7 @@ Module ModDrop
 
         myView = CType(Combo.Parent, MyView)
 
-        Sql = Replace(Sql, "View.KeyId", CStr(myView.KeyId), 1, -1, vbText)
+        Sql = Replace(Sql, "View.KeyId", CStr(myView.KeyId), 1, -1, vbTextCompare)
 
         DataAdapt = New SqlDataAdapter(Sql, AdoNet)
         DataAdapt.Fill(TableData, "Table")
@@ -302,9 +302,9 @@ Module ModDrop
                             Case "Informant", "NextOfKin"
                                 ' The leading empty entry copies the bare-named control itself,
                                 ' for example Client into Informant, before the suffixed fields.
-                                myFields = Split(",Relation,Email,Phone,Cell,Other,Street1,City,State,Zip", ",", -1, vbText)
+                                myFields = Split(",Relation,Email,Phone,Cell,Other,Street1,City,State,Zip", ",", -1, vbTextCompare)
                             Case Else
-                                myFields = Split("Street1,City,State,Zip", ",", -1, vbText)
+                                myFields = Split("Street1,City,State,Zip", ",", -1, vbTextCompare)
                         End Select
 
                         For j As Integer = 0 To UBound(myFields)

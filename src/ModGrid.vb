@@ -112,9 +112,9 @@ Module ModGrid
 
             Select Case Grid.SortDirection
                 Case "Asc"
-                    NewCol.HeaderCell.SortGlyphDirection = SortOrder.Ascending
+                    NewCol.HeaderCell.SortGlyphDirection = Windows.Forms.SortOrder.Ascending
                 Case "Desc"
-                    NewCol.HeaderCell.SortGlyphDirection = SortOrder.Descending
+                    NewCol.HeaderCell.SortGlyphDirection = Windows.Forms.SortOrder.Descending
                 Case Else
             End Select
         End If

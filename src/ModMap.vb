@@ -67,6 +67,17 @@ Module ModMap
         Return Bitmap
     End Function
 
+    ''' <summary>
+    ''' Browser for a "mapbrowser" row, placed like the row's text box.
+    ''' </summary>
+    Public Sub DrawMapBrowser(Index As Integer, View As MyView)
+        Dim Browser As New MyBrowser
+        View.Controls.Add(Browser)
+        Browser.Name = Views(View.Type, Index, Cols.Reference)
+        Browser.Location = New Point(Views(View.Type, Index, Cols.X), Views(View.Type, Index, Cols.Y))
+        Browser.Size = New Size(Views(View.Type, Index, Cols.Width), Views(View.Type, Index, Cols.Height))
+    End Sub
+
     Sub MapMouseMove(sender As Object, e As MouseEventArgs)
         Dim Mapbox As MyMapBox = CType(sender, MyMapBox)
     End Sub

@@ -166,7 +166,7 @@ Module ModRibbon
             oRibbon = New MyRibbon
             FormWorkspaces.Controls.Add(oRibbon)
 
-            oRibbon.Name = ModApplication.Ribbons(iInitial, 0, 0)
+            oRibbon.Name = "" & ModApplication.Ribbons(iInitial, 0, 0)
             oRibbon.AutoScroll = False
             oRibbon.BackColor = ModApplication.grey2
             oRibbon.Size = New Size(FormWorkspaces.Width, 91)

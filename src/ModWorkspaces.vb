@@ -301,7 +301,7 @@ Module ModWorkspaces
 
     Public Sub ResizeWorkspaceButtons(OpenBar As FlowLayoutPanel)
         Dim TotalWidth As Long
-        For Each c In OpenBar.Controls
+        For Each c As Object In OpenBar.Controls
             ' Each button counts its width plus 2 for margins.
             TotalWidth = TotalWidth + c.Width + 2
         Next
@@ -323,7 +323,7 @@ Module ModWorkspaces
 
             ' When the buttons fit, widths are reset to text width + 60, which also replaces the
             ' +120 set in DrawWorkspaceBar.
-            For Each c In OpenBar.Controls
+            For Each c As Object In OpenBar.Controls
                 Dim textSize As Size = TextRenderer.MeasureText(c.text, Segoe9)
                 c.Size = New Size(textSize.Width + 60, c.height)
             Next
