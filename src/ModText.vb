@@ -19,6 +19,8 @@ Module ModText
         Text.Visible = PNZ(Views(View.Type, Index, Cols.Visible), True)
         Text.Anchor = PNZ(Views(View.Type, Index, Cols.Anchor), AnchorStyles.Top Or AnchorStyles.Left)
         If Text.Tag = "password" Then Text.PasswordChar = "*"c
+        ' Mono gives a text box a menu of its own, which would stand in front of TextShortcut.
+        Text.ContextMenu = Nothing
         ' Like the combo, the box sits 3 pixels inside its cell.
         Text.Location = New Point(Views(View.Type, Index, Cols.X) + 3, Views(View.Type, Index, Cols.Y) + 3)
         Dim Width As Integer = Views(View.Type, Index, Cols.Width)
