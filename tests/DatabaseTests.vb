@@ -36,30 +36,28 @@ Public Class DatabaseTests
 
     <Fact>
     Public Sub ASecuredInstallLetsInOnlyAUserWithTheRightPassword()
-        Using Sql As New SqlStandIn
-            OnUiThread(
-                Sub()
-                    Sql.UseIt()
-                    SetKey("Activation", "TEST-ACTIVATED")
-                    Sql.Execute("INSERT INTO tblApplication (Id, option20) VALUES (100000, 1)")
-                    Sql.Execute("INSERT INTO tblPeople (Username, Password, UserType) VALUES (@p0, @p1, @p2)", "pilot", SHA256("wings"), "Pilot")
-                    Dim Message As String = Nothing
-                    WhenDialog(
-                        Sub(Dialog)
-                            Find(Dialog, "Username").Text = "pilot"
-                            Find(Dialog, "Password").Text = "feathers"
-                            Click(Dialog, "Login")
-                            Message = Find(Dialog, "Message").Text
-                            Assert.True(Dialog.Visible)
-                            Find(Dialog, "Password").Text = "wings"
-                            Click(Dialog, "Login")
-                        End Sub)
-                    Dim Window As FormWorkspaces = StartProgram()
-                    Assert.Equal("Login Failed", Message)
-                    Assert.Equal("pilot", AppUser)
-                    Assert.True(RibbonEnabled(Window, "update"))
-                End Sub)
-        End Using
+        Dim Message As String = Nothing
+        WithProgram(
+            Sub(Window)
+                Assert.Equal("Login Failed", Message)
+                Assert.Equal("pilot", AppUser)
+                Assert.True(RibbonEnabled(Window, "update"))
+            End Sub,
+            Sub(Sql)
+                SetKey("Activation", "TEST-ACTIVATED")
+                Sql.Execute("INSERT INTO tblApplication (Id, option20) VALUES (100000, 1)")
+                Sql.Execute("INSERT INTO tblPeople (Username, Password, UserType) VALUES (@p0, @p1, @p2)", "pilot", SHA256("wings"), "Pilot")
+                WhenDialog(
+                    Sub(Dialog)
+                        Find(Dialog, "Username").Text = "pilot"
+                        Find(Dialog, "Password").Text = "feathers"
+                        Click(Dialog, "Login")
+                        Message = Find(Dialog, "Message").Text
+                        Assert.True(Dialog.Visible)
+                        Find(Dialog, "Password").Text = "wings"
+                        Click(Dialog, "Login")
+                    End Sub)
+            End Sub)
     End Sub
 
 End Class

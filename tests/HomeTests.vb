@@ -14,106 +14,90 @@ Public Class HomeTests
 
     <Fact>
     Public Sub SaveStoresTheSettingsAndPutsExactlyTheChosenModifiersInTheGameFolder()
-        Using Sql As New SqlStandIn
-            OnUiThread(
-                Sub()
-                    Sql.UseIt()
-                    Dim Game As String = Path.Combine(TemporaryFolder(), "game.exe")
-                    Dim Reticle As String = Path.Combine(Path.GetDirectoryName(Game), "res_mods", "gui", "reticle.txt")
-                    Dim Window As FormWorkspaces = StartProgram()
-                    Dim Home As MyView = HomeView(Window)
-                    Home.Controls("@ApplicationPath").Text = Game
-                    Click(Home, "@Tracers")
-                    Click(Home, "@HUD")
-                    Click(Home, "GreenDouble")
-                    ClickRibbon(Window, "save")
-                    Assert.Equal({"res_mods/gui/reticle.txt", "res_mods/mods/HUD.txt", "res_mods/mods/Tracers.txt"}, GameFiles(Game))
-                    Assert.Contains("GreenDouble", File.ReadAllText(Reticle))
-                    Assert.Equal({Game, "1", "1", "GreenDouble", "0"}, {"ApplicationPath", "Tracers", "HUD", "Reticle", "Markers"}.Select(Function(Name) GetKey(Name, "")))
-                    Assert.False(RibbonEnabled(Window, "save"))
+        WithProgram(
+            Sub(Window)
+                Dim Game As String = Path.Combine(TemporaryFolder(), "game.exe")
+                Dim Reticle As String = Path.Combine(Path.GetDirectoryName(Game), "res_mods", "gui", "reticle.txt")
+                Dim Home As MyView = HomeView(Window)
+                Home.Controls("@ApplicationPath").Text = Game
+                Click(Home, "@Tracers")
+                Click(Home, "@HUD")
+                Click(Home, "GreenDouble")
+                ClickRibbon(Window, "save")
+                Assert.Equal({"res_mods/gui/reticle.txt", "res_mods/mods/HUD.txt", "res_mods/mods/Tracers.txt"}, GameFiles(Game))
+                Assert.Contains("GreenDouble", File.ReadAllText(Reticle))
+                Assert.Equal({Game, "1", "1", "GreenDouble", "0"}, {"ApplicationPath", "Tracers", "HUD", "Reticle", "Markers"}.Select(Function(Name) GetKey(Name, "")))
+                Assert.False(RibbonEnabled(Window, "save"))
 
-                    Click(Home, "@Tracers")
-                    Click(Home, "BlueSingle")
-                    ClickRibbon(Window, "save")
-                    Assert.Equal({"res_mods/gui/reticle.txt", "res_mods/mods/HUD.txt"}, GameFiles(Game))
-                    Assert.Contains("BlueSingle", File.ReadAllText(Reticle))
-                End Sub)
-        End Using
+                Click(Home, "@Tracers")
+                Click(Home, "BlueSingle")
+                ClickRibbon(Window, "save")
+                Assert.Equal({"res_mods/gui/reticle.txt", "res_mods/mods/HUD.txt"}, GameFiles(Game))
+                Assert.Contains("BlueSingle", File.ReadAllText(Reticle))
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub RefreshReloadsTheStoreAndCancelKeepsAnUnsavedChange()
-        Using Sql As New SqlStandIn
-            OnUiThread(
-                Sub()
-                    Sql.UseIt()
-                    Dim Window As FormWorkspaces = StartProgram()
-                    Dim Home As MyView = HomeView(Window)
-                    SetKey("Carousel", "1")
-                    ClickRibbon(Window, "refresh")
-                    Assert.Equal("1", Home.Controls("@Carousel").Text)
+        WithProgram(
+            Sub(Window)
+                Dim Home As MyView = HomeView(Window)
+                SetKey("Carousel", "1")
+                ClickRibbon(Window, "refresh")
+                Assert.Equal("1", Home.Controls("@Carousel").Text)
 
-                    Click(Home, "@Markers")
-                    Dim Question As String = Nothing
-                    WhenDialog(
-                        Sub(Dialog)
-                            Question = DialogText(Dialog)
-                            Click(Dialog, "Cancel")
-                        End Sub)
-                    ClickRibbon(Window, "refresh")
-                    Assert.Equal("Save record?", Question)
-                    Assert.Equal("1", Home.Controls("@Markers").Text)
-                    Assert.Equal("", GetKey("Markers", ""))
-                    Assert.True(RibbonEnabled(Window, "save"))
-                End Sub)
-        End Using
+                Click(Home, "@Markers")
+                Dim Question As String = Nothing
+                WhenDialog(
+                    Sub(Dialog)
+                        Question = DialogText(Dialog)
+                        Click(Dialog, "Cancel")
+                    End Sub)
+                ClickRibbon(Window, "refresh")
+                Assert.Equal("Save record?", Question)
+                Assert.Equal("1", Home.Controls("@Markers").Text)
+                Assert.Equal("", GetKey("Markers", ""))
+                Assert.True(RibbonEnabled(Window, "save"))
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub TheGamePathButtonFillsTheBoxAndTheBoxMenuEditsIt()
-        Using Sql As New SqlStandIn
-            OnUiThread(
-                Sub()
-                    Sql.UseIt()
-                    Dim Game As String = Path.Combine(TemporaryFolder(), "game.exe")
-                    File.WriteAllText(Game, "")
-                    Dim Window As FormWorkspaces = StartProgram()
-                    Dim Home As MyView = HomeView(Window)
-                    Dim Box As MyText = Home.Controls("@ApplicationPath")
-                    WhenDialog(
-                        Sub(Dialog)
-                            Descendants(Dialog).OfType(Of ComboBox).First(Function(Name) Name.DropDownStyle = ComboBoxStyle.DropDown).Text = Game
-                            Descendants(Dialog).OfType(Of Button).First(Function(Button) Button.Text.Replace("&", "") = "Open").PerformClick()
-                        End Sub)
-                    Click(Home, "filebox")
-                    Assert.Equal(Game, Box.Text)
-                    Assert.True(RibbonEnabled(Window, "save"))
+        WithProgram(
+            Sub(Window)
+                Dim Game As String = Path.Combine(TemporaryFolder(), "game.exe")
+                File.WriteAllText(Game, "")
+                Dim Home As MyView = HomeView(Window)
+                Dim Box As MyText = Home.Controls("@ApplicationPath")
+                WhenDialog(
+                    Sub(Dialog)
+                        Descendants(Dialog).OfType(Of ComboBox).First(Function(Name) Name.DropDownStyle = ComboBoxStyle.DropDown).Text = Game
+                        Descendants(Dialog).OfType(Of Button).First(Function(Button) Button.Text.Replace("&", "") = "Open").PerformClick()
+                    End Sub)
+                Click(Home, "filebox")
+                Assert.Equal(Game, Box.Text)
+                Assert.True(RibbonEnabled(Window, "save"))
 
-                    ' The box's right-click menu.
-                    For Each Command As String In {"Cut", "Paste"}
-                        Box.SelectAll()
-                        MouseClick(Box, Box.ClientRectangle, 3)
-                        WaitFor(Function() TextShortcut.Visible, "No menu on a right click.")
-                        MouseClick(TextShortcut, TextShortcut.Items.Cast(Of ToolStripItem).First(Function(Item) Item.Text = Command).Bounds, 1)
-                        WaitFor(Function() Box.Text = If(Command = "Cut", "", Game), Command & " did not change the box.")
-                    Next
-                End Sub)
-        End Using
+                ' The box's right-click menu.
+                For Each Command As String In {"Cut", "Paste"}
+                    Box.SelectAll()
+                    MouseClick(Box, Box.ClientRectangle, 3)
+                    WaitFor(Function() TextShortcut.Visible, "No menu on a right click.")
+                    MouseClick(TextShortcut, TextShortcut.Items.Cast(Of ToolStripItem).First(Function(Item) Item.Text = Command).Bounds, 1)
+                    WaitFor(Function() Box.Text = If(Command = "Cut", "", Game), Command & " did not change the box.")
+                Next
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub LaunchStartsTheLauncher()
-        Using Sql As New SqlStandIn
-            OnUiThread(
-                Sub()
-                    Sql.UseIt()
-                    Dim Log As String = Path.Combine(Application.StartupPath, "Resources", "Launcher.log")
-                    Dim Before As Integer = If(File.Exists(Log), File.ReadAllLines(Log).Length, 0)
-                    Dim Window As FormWorkspaces = StartProgram()
-                    ClickRibbon(Window, "launch")
-                    WaitFor(Function() File.Exists(Log) AndAlso File.ReadAllLines(Log).Length = Before + 1, "Launcher.log got no line.")
-                End Sub)
-        End Using
+        WithProgram(
+            Sub(Window)
+                Dim Log As String = Path.Combine(Application.StartupPath, "Resources", "Launcher.log")
+                Dim Before As Integer = If(File.Exists(Log), File.ReadAllLines(Log).Length, 0)
+                ClickRibbon(Window, "launch")
+                WaitFor(Function() File.Exists(Log) AndAlso File.ReadAllLines(Log).Length = Before + 1, "Launcher.log got no line.")
+            End Sub)
     End Sub
 
 End Class

@@ -5,24 +5,20 @@ Public Class StartTests
 
     <Fact>
     Public Sub StartShowsTheHomeViewAndTheRibbonBehindTheLicenceGate()
-        Using Sql As New SqlStandIn
-            OnUiThread(
-                Sub()
-                    Sql.UseIt()
-                    Dim Window As FormWorkspaces = StartProgram()
-                    Dim Home As MyView = HomeView(Window)
-                    Assert.True(Home.Visible)
-                    For Each Name As String In {"@DeleteLogs", "@DeleteCache", "@Priority", "@ApplicationPath", "filebox",
-                                                "@WhoDaBots", "@Tracers", "@Markers", "@BombSight", "@GroundMarkers", "@HUD", "@Carousel",
-                                                "BlueSingle", "BlueDouble", "GreenSingle", "GreenDouble", "FreonStyle", "RedGreen", "HighContrast"}
-                        Assert.True(Home.Controls(Name).Visible, Name)
-                    Next
-                    Assert.Equal(7, Home.Controls.OfType(Of MyPicture).Count(Function(Picture) Picture.Image IsNot Nothing))
-                    ' Not activated: About, and the view's own Refresh, Close and Launch.
-                    Assert.Equal({False, True, True, True, False, True},
-                                 {"save", "refresh", "close", "launch", "update", "about"}.Select(Function(Name) RibbonEnabled(Window, Name)))
-                End Sub)
-        End Using
+        WithProgram(
+            Sub(Window)
+                Dim Home As MyView = HomeView(Window)
+                Assert.True(Home.Visible)
+                For Each Name As String In {"@DeleteLogs", "@DeleteCache", "@Priority", "@ApplicationPath", "filebox",
+                                            "@WhoDaBots", "@Tracers", "@Markers", "@BombSight", "@GroundMarkers", "@HUD", "@Carousel",
+                                            "BlueSingle", "BlueDouble", "GreenSingle", "GreenDouble", "FreonStyle", "RedGreen", "HighContrast"}
+                    Assert.True(Home.Controls(Name).Visible, Name)
+                Next
+                Assert.Equal(7, Home.Controls.OfType(Of MyPicture).Count(Function(Picture) Picture.Image IsNot Nothing))
+                ' Not activated: About, and the view's own Refresh, Close and Launch.
+                Assert.Equal({False, True, True, True, False, True},
+                             {"save", "refresh", "close", "launch", "update", "about"}.Select(Function(Name) RibbonEnabled(Window, Name)))
+            End Sub)
     End Sub
 
     <Fact>
@@ -44,50 +40,42 @@ Public Class StartTests
 
     <Fact>
     Public Sub AboutShowsTheNameAndVersionUntilOk()
-        Using Sql As New SqlStandIn
-            OnUiThread(
-                Sub()
-                    Sql.UseIt()
-                    Dim Window As FormWorkspaces = StartProgram()
-                    Dim Text As String = Nothing
-                    WhenDialog(
-                        Sub(Dialog)
-                            Text = DialogText(Dialog)
-                            Click(Dialog, "Ok")
-                        End Sub)
-                    ClickRibbon(Window, "about")
-                    Assert.Contains(AppName & vbCrLf & "Version " & AppVersion, Text)
-                    Assert.DoesNotContain(Application.OpenForms.OfType(Of MyDialog), Function(Dialog) Dialog.Visible)
-                End Sub)
-        End Using
+        WithProgram(
+            Sub(Window)
+                Dim Text As String = Nothing
+                WhenDialog(
+                    Sub(Dialog)
+                        Text = DialogText(Dialog)
+                        Click(Dialog, "Ok")
+                    End Sub)
+                ClickRibbon(Window, "about")
+                Assert.Contains(AppName & vbCrLf & "Version " & AppVersion, Text)
+                Assert.DoesNotContain(Application.OpenForms.OfType(Of MyDialog), Function(Dialog) Dialog.Visible)
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub ClosingWithAnUnsavedChangeAsksAndCancelKeepsTheWindowOpen()
-        Using Sql As New SqlStandIn
-            OnUiThread(
-                Sub()
-                    Sql.UseIt()
-                    Dim Window As FormWorkspaces = StartProgram()
-                    Click(HomeView(Window), "@Tracers")
-                    Dim Question As String = Nothing
-                    WhenDialog(
-                        Sub(Dialog)
-                            Question = DialogText(Dialog)
-                            Assert.Equal({"Yes", "No", "Cancel"}, Descendants(Dialog).OfType(Of MyDialogButton).Select(Function(Button) Button.Text))
-                            Click(Dialog, "Cancel")
-                        End Sub)
-                    ClickRibbon(Window, "close")
-                    Assert.Equal("Save record?", Question)
-                    Assert.True(Window.Visible)
+        WithProgram(
+            Sub(Window)
+                Click(HomeView(Window), "@Tracers")
+                Dim Question As String = Nothing
+                WhenDialog(
+                    Sub(Dialog)
+                        Question = DialogText(Dialog)
+                        Assert.Equal({"Yes", "No", "Cancel"}, Descendants(Dialog).OfType(Of MyDialogButton).Select(Function(Button) Button.Text))
+                        Click(Dialog, "Cancel")
+                    End Sub)
+                ClickRibbon(Window, "close")
+                Assert.Equal("Save record?", Question)
+                Assert.True(Window.Visible)
 
-                    ' The window's close box asks the same; No closes without saving.
-                    WhenDialog(Sub(Dialog) Click(Dialog, "No"))
-                    Window.Close()
-                    Assert.False(Window.Visible)
-                    Assert.Equal("", GetKey("Tracers", ""))
-                End Sub)
-        End Using
+                ' The window's close box asks the same; No closes without saving.
+                WhenDialog(Sub(Dialog) Click(Dialog, "No"))
+                Window.Close()
+                Assert.False(Window.Visible)
+                Assert.Equal("", GetKey("Tracers", ""))
+            End Sub)
     End Sub
 
 End Class

@@ -102,6 +102,21 @@ Module TestProgram
     End Function
 
     ''' <summary>
+    ''' Runs Body on the program started against a SQL Server stand-in of its own; Prepare, when given,
+    ''' runs first, with the settings already pointing at the stand-in.
+    ''' </summary>
+    Public Sub WithProgram(Body As Action(Of FormWorkspaces), Optional Prepare As Action(Of SqlStandIn) = Nothing)
+        Using Sql As New SqlStandIn
+            OnUiThread(
+                Sub()
+                    Sql.UseIt()
+                    If Prepare IsNot Nothing Then Prepare(Sql)
+                    Body(StartProgram())
+                End Sub)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Answer runs on the next window that opens over the main window.
     ''' </summary>
     Public Sub WhenDialog(Answer As Action(Of Form))
@@ -209,7 +224,11 @@ Public Class Service
     Public Sub New(Arguments As String)
         Port = FreePort()
         Process = Process.Start(New ProcessStartInfo("python3", String.Format(Arguments, Port)) With {.UseShellExecute = False})
-        WaitFor(Function() Listening(), "The service did not start: python3 " & Arguments)
+        Dim Clock As Stopwatch = Stopwatch.StartNew()
+        Do Until Listening()
+            If Clock.Elapsed > TimeSpan.FromSeconds(10) Then Throw New TimeoutException("The service did not start: python3 " & Arguments)
+            Thread.Sleep(50)
+        Loop
     End Sub
 
     ''' <summary>

@@ -1,13 +1,21 @@
 ''' <summary>
-''' Update (job 9), on an activated install without logins.
+''' Update (job 9), on an activated install without logins, with python's http.server as the update
+''' location.
 ''' </summary>
 Public Class UpdateTests
 
-    Private Sub StartActivated(Sql As SqlStandIn, Address As String)
-        Sql.UseIt()
-        SetKey("Activation", "TEST-ACTIVATED")
-        SetKey("UpdateAddress", Address)
-        Sql.Execute("INSERT INTO tblApplication (Id, option20) VALUES (100000, 0)")
+    ''' <summary>
+    ''' Runs Body on the program started activated, with UpdateAddress at a server of Served.
+    ''' </summary>
+    Private Sub WithUpdateServer(Served As String, Body As Action(Of FormWorkspaces))
+        Using Web As New Service("-m http.server --bind 127.0.0.1 {0} --directory """ & Served & """")
+            WithProgram(Body,
+                Sub(Sql)
+                    SetKey("Activation", "TEST-ACTIVATED")
+                    SetKey("UpdateAddress", "http://127.0.0.1:" & Web.Port)
+                    Sql.Execute("INSERT INTO tblApplication (Id, option20) VALUES (100000, 0)")
+                End Sub)
+        End Using
     End Sub
 
     <Fact>
@@ -17,64 +25,51 @@ Public Class UpdateTests
         Dim Program As String = GetType(FormWorkspaces).Assembly.Location
         Dim Original As Byte() = File.ReadAllBytes(Program)
         Dim NewBuild As Byte() = Original.Concat({CByte(0)}).ToArray()
-        Using Sql As New SqlStandIn, Web As New Service("-m http.server --bind 127.0.0.1 {0} --directory """ & Served & """")
-            Try
-                OnUiThread(
-                    Sub()
-                        StartActivated(Sql, "http://127.0.0.1:" & Web.Port)
-                        Dim Window As FormWorkspaces = StartProgram()
-                        WhenDialog(
-                            Sub(Dialog)
-                                ' Nothing to download yet: the update fails and the program stays.
-                                Click(Dialog, "Update")
-                                WaitFor(Function() Find(Dialog, "LabelStatus").Text.StartsWith("The update failed"), "No failure shown: " & DialogText(Dialog))
-                                Assert.Equal(Original, File.ReadAllBytes(Program))
+        Try
+            WithUpdateServer(Served,
+                Sub(Window)
+                    WhenDialog(
+                        Sub(Dialog)
+                            ' Nothing to download yet: the update fails and the program stays.
+                            Click(Dialog, "Update")
+                            WaitFor(Function() Find(Dialog, "LabelStatus").Text.StartsWith("The update failed"), "No failure shown.")
+                            Assert.Equal(Original, File.ReadAllBytes(Program))
 
-                                File.WriteAllBytes(Path.Combine(Served, Path.GetFileName(Program)), NewBuild)
-                                Click(Dialog, "Update")
-                                WaitFor(Function() Dialog.Controls.Find("Restart", True).Any(), "No Restart offered.")
-                                Assert.Equal(100, CType(Find(Dialog, "ProgressBar"), ProgressBar).Value)
-                                Assert.Equal(NewBuild, File.ReadAllBytes(Program))
-                                Assert.Equal(Original, File.ReadAllBytes(Program & ".old"))
-                                Click(Dialog, "Close")
-                            End Sub)
-                        ClickRibbon(Window, "update")
-                    End Sub)
-            Finally
-                File.WriteAllBytes(Program, Original)
-                File.Delete(Program & ".old")
-            End Try
-        End Using
+                            File.WriteAllBytes(Path.Combine(Served, Path.GetFileName(Program)), NewBuild)
+                            Click(Dialog, "Update")
+                            WaitFor(Function() Dialog.Controls.Find("Restart", True).Any(), "No Restart offered.")
+                            Assert.Equal(100, CType(Find(Dialog, "ProgressBar"), ProgressBar).Value)
+                            Assert.Equal(NewBuild, File.ReadAllBytes(Program))
+                            Assert.Equal(Original, File.ReadAllBytes(Program & ".old"))
+                            Click(Dialog, "Close")
+                        End Sub)
+                    ClickRibbon(Window, "update")
+                End Sub)
+        Finally
+            File.WriteAllBytes(Program, Original)
+            File.Delete(Program & ".old")
+        End Try
     End Sub
 
     <Fact>
     Public Sub UpdateSaysWhenNothingIsNewerOrTheAddressDoesNotAnswer()
         Dim Served As String = TemporaryFolder()
         File.WriteAllText(Path.Combine(Served, "version.txt"), AppVersion)
-        Using Sql As New SqlStandIn, Web As New Service("-m http.server --bind 127.0.0.1 {0} --directory """ & Served & """")
-            OnUiThread(
-                Sub()
-                    StartActivated(Sql, "http://127.0.0.1:" & Web.Port)
-                    Dim Window As FormWorkspaces = StartProgram()
-                    Dim Texts As New List(Of String)
-                    WhenDialog(
-                        Sub(Dialog)
-                            Texts.Add(DialogText(Dialog))
-                            Click(Dialog, "Ok")
-                        End Sub)
-                    ClickRibbon(Window, "update")
-
-                    SetKey("UpdateAddress", "http://127.0.0.1:" & Service.FreePort())
-                    WhenDialog(
-                        Sub(Dialog)
-                            Texts.Add(DialogText(Dialog))
-                            Click(Dialog, "Ok")
-                        End Sub)
-                    ClickRibbon(Window, "update")
-                    Assert.Contains("Version " & AppVersion & " is up to date.", Texts(0))
-                    Assert.Contains("Could not check for an update.", Texts(1))
-                End Sub)
-        End Using
+        WithUpdateServer(Served,
+            Sub(Window)
+                Dim Texts As New List(Of String)
+                Dim Answer As Action(Of Form) = Sub(Dialog)
+                                                    Texts.Add(DialogText(Dialog))
+                                                    Click(Dialog, "Ok")
+                                                End Sub
+                WhenDialog(Answer)
+                ClickRibbon(Window, "update")
+                SetKey("UpdateAddress", "http://127.0.0.1:" & Service.FreePort())
+                WhenDialog(Answer)
+                ClickRibbon(Window, "update")
+                Assert.Contains("Version " & AppVersion & " is up to date.", Texts(0))
+                Assert.Contains("Could not check for an update.", Texts(1))
+            End Sub)
     End Sub
 
 End Class
