@@ -605,6 +605,9 @@ Module ModDialogs
                 Dialogview.Dispose()
             Case "Restart"
                 Application.Restart()
+                ' Under Mono, Restart from a modal dialog starts the new process but leaves this one
+                ' running; End finishes the exit as Restart does on Windows.
+                End
             Case "Set Range"
                 SetRange(Dialogview)
 

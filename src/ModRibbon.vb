@@ -166,6 +166,7 @@ Module ModRibbon
             oRibbon = New MyRibbon
             FormWorkspaces.Controls.Add(oRibbon)
 
+            ' An empty slot gives "" rather than Nothing, which Mono's lookups by name cannot take.
             oRibbon.Name = "" & ModApplication.Ribbons(iInitial, 0, 0)
             oRibbon.AutoScroll = False
             oRibbon.BackColor = ModApplication.grey2
