@@ -36,12 +36,14 @@ Module TestProgram
     Private UiThread As Thread
 
     ''' <summary>
-    ''' Runs Body on the one STA thread all tests share (Mono's WinForms serves a single UI thread),
-    ''' with a settings store of its own, then disposes every window.
+    ''' Runs Body on the one STA thread all tests share, with a settings store of its own, then disposes
+    ''' every window. Mono marshals async continuations to the thread that made the first control, so
+    ''' tests touch the program's modules (whose start makes a form) only in Body.
     ''' </summary>
     Public Sub OnUiThread(Body As Action)
         If UiThread Is Nothing Then
             UiThread = New Thread(Sub()
+                                      SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
                                       For Each Item As Action In Work.GetConsumingEnumerable()
                                           Item()
                                       Next

@@ -5,12 +5,14 @@
 Public Class UpdateTests
 
     ''' <summary>
-    ''' Runs Body on the program started activated, with UpdateAddress at a server of Served.
+    ''' Runs Body on the program started activated, with UpdateAddress at a server of Served whose
+    ''' version.txt names Version (by default the program's own).
     ''' </summary>
-    Private Sub WithUpdateServer(Served As String, Body As Action(Of FormWorkspaces))
+    Private Sub WithUpdateServer(Served As String, Body As Action(Of FormWorkspaces), Optional Version As String = Nothing)
         Using Web As New Service("-m http.server --bind 127.0.0.1 {0} --directory """ & Served & """")
             WithProgram(Body,
                 Sub(Sql)
+                    File.WriteAllText(Path.Combine(Served, "version.txt"), If(Version, AppVersion))
                     SetKey("Activation", "TEST-ACTIVATED")
                     SetKey("UpdateAddress", "http://127.0.0.1:" & Web.Port)
                     Sql.Execute("INSERT INTO tblApplication (Id, option20) VALUES (100000, 0)")
@@ -21,7 +23,6 @@ Public Class UpdateTests
     <Fact>
     Public Sub UpdatePutsTheNewerServedProgramInPlaceAndOffersRestart()
         Dim Served As String = TemporaryFolder()
-        File.WriteAllText(Path.Combine(Served, "version.txt"), "9.0.0" & vbLf)
         Dim Program As String = GetType(FormWorkspaces).Assembly.Location
         Dim Original As Byte() = File.ReadAllBytes(Program)
         Dim NewBuild As Byte() = Original.Concat({CByte(0)}).ToArray()
@@ -44,7 +45,7 @@ Public Class UpdateTests
                             Click(Dialog, "Close")
                         End Sub)
                     ClickRibbon(Window, "update")
-                End Sub)
+                End Sub, "9.0.0" & vbLf)
         Finally
             File.WriteAllBytes(Program, Original)
             File.Delete(Program & ".old")
@@ -53,9 +54,7 @@ Public Class UpdateTests
 
     <Fact>
     Public Sub UpdateSaysWhenNothingIsNewerOrTheAddressDoesNotAnswer()
-        Dim Served As String = TemporaryFolder()
-        File.WriteAllText(Path.Combine(Served, "version.txt"), AppVersion)
-        WithUpdateServer(Served,
+        WithUpdateServer(TemporaryFolder(),
             Sub(Window)
                 Dim Texts As New List(Of String)
                 Dim Answer As Action(Of Form) = Sub(Dialog)
