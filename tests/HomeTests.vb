@@ -19,8 +19,15 @@ Public Class HomeTests
                 Dim Game As String = Path.Combine(TemporaryFolder(), "game.exe")
                 Dim Reticle As String = Path.Combine(Path.GetDirectoryName(Game), "res_mods", "gui", "reticle.txt")
                 Dim Home As MyView = HomeView(Window)
-                Home.Controls("@ApplicationPath").Text = Game
+                ' A Game Path whose folder is missing: the settings are stored and no folder is made.
+                Dim Missing As String = Path.Combine(Path.GetDirectoryName(Game), "missing", "game.exe")
+                Home.Controls("@ApplicationPath").Text = Missing
                 Click(Home, "@Tracers")
+                ClickRibbon(Window, "save")
+                Assert.Equal({Missing, "1"}, {"ApplicationPath", "Tracers"}.Select(Function(Name) GetKey(Name, "")))
+                Assert.False(Directory.Exists(Path.GetDirectoryName(Missing)))
+
+                Home.Controls("@ApplicationPath").Text = Game
                 Click(Home, "@HUD")
                 Click(Home, "GreenDouble")
                 ClickRibbon(Window, "save")
