@@ -30,6 +30,7 @@ Module ModConnection
     ''' <summary>
     ''' Reopens AdoNet from the settings the Connect dialog stores. Returns "" when open, else the
     ''' reason. Readers are left open by their callers, so the connection allows several at once.
+    ''' The setting names are spelled as the Connect view's rows store them (Mono's store minds case).
     ''' </summary>
     Private Function OpenConnection() As String
         If GetKey("server", "") = "" Then Return "Enter the server to connect to."
