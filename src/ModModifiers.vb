@@ -77,9 +77,11 @@ Module ModModifiers
     ''' </summary>
     Private Sub InstallPackage(Package As String, Install As Boolean)
         Dim GamePath As String = GetKey("ApplicationPath", "")
-        If GamePath = "" OrElse Not Directory.Exists(Path.GetDirectoryName(GamePath)) Then Exit Sub
+        If GamePath = "" Then Exit Sub
+        Dim GameFolder As String = Path.GetDirectoryName(GamePath)
+        If Not Directory.Exists(GameFolder) Then Exit Sub
         For Each Source As String In Directory.GetFiles(Package, "*", SearchOption.AllDirectories)
-            Dim Target As String = Path.Combine(Path.GetDirectoryName(GamePath), Source.Substring(Package.Length + 1))
+            Dim Target As String = Path.Combine(GameFolder, Source.Substring(Package.Length + 1))
             If Install Then
                 Directory.CreateDirectory(Path.GetDirectoryName(Target))
                 File.Copy(Source, Target, True)
