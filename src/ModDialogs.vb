@@ -666,6 +666,7 @@ Module ModDialogs
             Else
                 View.Controls("Message").Text = "Login Failed"
             End If
+            Reader.Close()
         End If
 
     End Sub
@@ -692,6 +693,7 @@ Module ModDialogs
                     Reader = cmdPassword.ExecuteReader
                     Reader.Read()
                     If Reader.HasRows Then
+                        Reader.Close()
                         strCriteria = "UPDATE tblPeople set password = @newpassword WHERE username like @username AND password like @password"
                         Dim cmd As New SqlCommand(strCriteria, AdoNet)
                         cmd.Parameters.AddWithValue("@newpassword", SHA256(NewPassword) & "")
@@ -701,6 +703,7 @@ Module ModDialogs
                         View.Controls("Message").Text = "Password Changed"
                         View.Controls("Message").ForeColor = Color.DarkGreen
                     Else
+                        Reader.Close()
                         View.Controls("Message").Text = "Login Failed"
                     End If
                 Else

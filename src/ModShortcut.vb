@@ -390,7 +390,7 @@ Module ModShortcut
                 Dim st As String = "SELECT Value1 FROM tblGeneral WHERE deleted = 0 AND type = 8"
                 Dim SqlCommand As SqlCommand = New SqlCommand(st, AdoNet)
                 ' Any exception is caught and ignored, so failures here never stop start-up.
-                SqlCommand.ExecuteReader()
+                SqlCommand.ExecuteReader().Close()
             Catch ex As Exception
             End Try
         End If
