@@ -107,7 +107,7 @@ Module ModViews
     End Function
 
     Public Sub DrawChildView(iView As Integer, Id As Long, KeyId As Long, View As MyView)
-        Dim Child As MyView = View.Controls("View" & iView)
+        Dim Child As MyView = View.Controls("Child")
 
         If IsNothing(Child) Then
             'Create new one
@@ -541,7 +541,7 @@ Module ModViews
                 Dim Sql As String = GetViewSql(View)
                 Dim Cmd As New SqlClient.SqlCommand(Sql, AdoNet)
                 Try
-                    Dim Ds As SqlClient.SqlDataReader = Cmd.ExecuteReader
+                    Using Ds As SqlClient.SqlDataReader = Cmd.ExecuteReader
                     Dim txt As String
                     ' Only the first row is used, matching the TOP 1 in GetViewSql.
                     Ds.Read()
@@ -669,13 +669,15 @@ Module ModViews
                     Else
                         ' No matching row means a new record. SaveRecord will INSERT it.
                         View.Id = 1
-                        Label.Text = "New " & Views(View.Type, 0, 2)
+                        ' Only a workspace holds a Title label; a dialog or a parent view does not.
+                        If Not IsNothing(Label) Then Label.Text = "New " & Views(View.Type, 0, 2)
                     End If
                     View.Changed = False
                     Dim Workspace As MyWorkspace = View.Parent
+                    End Using
 
                 Catch ex As Exception
-
+                    DrawDialog("OK", "Load", ex.Message, Nothing)
                 End Try
             End If
             View.Initialising = False
@@ -795,7 +797,9 @@ Module ModViews
 
                     Case vbNo
                         View = GetCurrentView()
-                        View.Changed = False
+                        For i As Integer = 1 To UBound(Views)
+                            Views(i).Changed = False
+                        Next
                 End Select
             End If
         End If
@@ -864,8 +868,9 @@ Module ModViews
             Next
 
             If Update <> "" Then
-                ' @User is added after the field loop so it cannot shift the @pN numbering.
+                ' @User and @Now are added after the field loop so they cannot shift the @pN numbering.
                 Params.Add(New SqlClient.SqlParameter("@User", "" & PNZ(AppUser, WinUser)))
+                Params.Add(New SqlClient.SqlParameter("@Now", Now))
 
                 ' Id 1 marks a record not yet in the table. LoadView sets it when no row is found,
                 ' and DrawView hides the "new" button for it.
@@ -874,8 +879,8 @@ Module ModViews
                     ' Data and Fields already end with a separator, so the fixed audit columns
                     ' follow them directly. For two edited fields this gives "(A, B, type, keyId,
                     ' Created, CreatedBy, Modified, ModifiedBy)" and "(@p0,@p1,<column
-                    ' 6>,<KeyId>,'<now>',@User,'<now>',@User)".
-                    Data = "(" & Data & DefaultName & "," & View.KeyId & ",'" & Now & "',@User,'" & Now() & "',@User" & ")"
+                    ' 6>,<KeyId>,@Now,@User,@Now,@User)".
+                    Data = "(" & Data & DefaultName & "," & View.KeyId & ",@Now,@User,@Now,@User" & ")"
                     Sql = "INSERT INTO " & Views(View.Type, 0, 3) & Fields & " OUTPUT INSERTED.Id VALUES " & Data
                     Dim Cmd As New SqlClient.SqlCommand(Sql, AdoNet)
                     Cmd.Parameters.AddRange(Params.ToArray)
@@ -907,7 +912,7 @@ Module ModViews
 
                 Else
                     'Update
-                    Update = Update & " Modified='" & Now() & "', ModifiedBy=@User"
+                    Update = Update & " Modified=@Now, ModifiedBy=@User"
                     Sql = "UPDATE " & Target & " SET " & Update & " WHERE id=" & View.Id
                     Dim Cmd As New System.Data.SqlClient.SqlCommand(Sql, AdoNet)
                     Cmd.Parameters.AddRange(Params.ToArray)
