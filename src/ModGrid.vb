@@ -483,12 +483,12 @@ Module ModGrid
                     End If
 
                     If Not thisView.Parent.Disposing And Grid.RowCount > 0 Then
-                        Grid.CurrentCell = Grid.Rows(RowIndex).Cells(ColumnIndex)
+                        Grid.CurrentCell = Grid.Rows(Math.Min(RowIndex, Grid.RowCount - 1)).Cells(ColumnIndex)
                         Grid.LastCell = Grid.CurrentCell
 
                     End If
                 Catch ex As Exception
-
+                    DrawDialog("OK", "Load", ex.Message, Nothing)
                 End Try
 
                 AddHandler Grid.CurrentCellChanged, AddressOf CellChanged
@@ -538,6 +538,9 @@ Module ModGrid
                 '|only add a join clause once
                 '####################
                 If InStr(SelectSql, JoinTableSql, CompareMethod.Text) = 0 And TableRef <> MainTable Then SelectSql = SelectSql & JoinTableSql
+            ElseIf ColumnType <> "Excel" Then
+                ' The grid's columns end at the first row of another kind, as in DrawGrid.
+                Exit For
             End If
         Next
         '####################
@@ -602,7 +605,7 @@ Module ModGrid
             Case -1
                 SortSql = " ORDER BY Id DESC "
             Case Else
-                If Views(Tab, Grid.Index, 14) = "" Then
+                If Grid.SortDirection = "" Then
                     SortSql = " ORDER BY Id ASC "
                 Else
                     SortSql = " ORDER BY " & Grid.Columns(Grid.SortColumn).Tag & " " & Grid.SortDirection
@@ -651,10 +654,11 @@ Module ModGrid
                     Data = Replace(Data, "NULL", "", 1, -1, CompareMethod.Text)
                     Dim Length As Integer = Len(Data)
 
+                    ' Grouped as text, so a leading zero, a plus sign or a letter stays as typed.
                     If Length > 7 Then
-                        Data = Format(CDbl(Data), "###-###-####")
+                        Data = Left(Data, Length - 7) & "-" & Mid(Data, Length - 6, 3) & "-" & Right(Data, 4)
                     ElseIf Length > 4 Then
-                        Data = Format(CDbl(Data), "###-####")
+                        Data = Left(Data, Length - 4) & "-" & Right(Data, 4)
                     End If
 
                     If PDBNull(ThisGrid.CurrentCell.Value, "") <> Data Then ThisGrid.CurrentCell.Value = Data
@@ -1023,6 +1027,8 @@ Module ModGrid
         Dim Column As MyColumn = ThisGrid.CurrentCell.OwningColumn, Cell As MyCell = ThisGrid.CurrentCell
 
 
+        ' The drop button of the last edit is disposed, not only removed.
+        If Not IsNothing(Editor.Controls("GridDrop")) Then Editor.Controls("GridDrop").Dispose()
         Editor.Controls.Clear()
         Editor.ReadOnly = Column.IsReadOnly
 
