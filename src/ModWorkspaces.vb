@@ -139,12 +139,14 @@ Module ModWorkspaces
         Dim ClosingWorkspace As MyWorkspace = Nothing
         Dim PreviousWorkspace As MyWorkspace
         Dim WorkspaceList As MyWorkspace = DirectCast(FormWorkspaces.Controls("workspaces"), MyWorkspace)
+        ' A tab's close button first brings its area to the front, as a click on the tab does.
+        If Not IsNothing(sender) Then WorkspaceBarClick(sender.Parent, Nothing)
         Dim Child As MyView = GetCurrentChild()
         Dim View As MyView = GetCurrentView()
-        Dim Result As MsgBoxResult = MsgBoxResult.Yes
+        Dim Result As MsgBoxResult = MsgBoxResult.Cancel
 
 
-        ' If validation fails, nothing is saved or closed and Yes is still returned.
+        ' If validation fails, nothing is saved or closed and Cancel is returned.
         If ValidateView(View) Then
 
             Result = SaveView(True)
