@@ -443,6 +443,9 @@ Module ModDrop
                 Panel.Focus()
                 Grid2.Focus()
 
+            Else
+                ' An empty list shows nothing, as in DrawDrop.
+                Panel.Dispose()
             End If
 
         End If

@@ -31,11 +31,14 @@ Public Class MyDrop
         Select Case keyData
 
             Case Keys.Tab
+                ' A list dropped under a grid cell has no Combo; the key goes on to the base.
+                If IsNothing(Combo) Then Exit Select
                 Combo.Focus()
                 CType(Combo.Parent, MyView).SelectNextControl(Combo, True, True, False, True)
                 Return True
 
             Case Keys.Escape
+                If IsNothing(Combo) Then Exit Select
                 Combo.Focus()
                 Return True
 
@@ -58,6 +61,8 @@ Public Class MyDrop
 
             Case Keys.Return
                 myGrid = CType(Controls(0), MyDropGrid)
+                ' With a row selected the list takes Enter itself; with none there is nothing to copy.
+                If myGrid.SelectedCells.Count = 0 Then Exit Select
                 myPanel = CType(myGrid.Parent, MyDrop)
                 myCombo = myPanel.Combo
                 ' Initialising is held True while the text is written and cleared only after focus
