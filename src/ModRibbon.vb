@@ -175,6 +175,8 @@ Module ModRibbon
             oRibbon.Anchor = AnchorStyles.Top + AnchorStyles.Left
 
             iX = -2
+            ' Each ribbon starts its groups and small-button columns afresh.
+            sGroup = "" : iSmallCount = 0 : iBottom = 1
 
             ' For each ribbon, slot 0 is the tab name and slots 1 to 20 are buttons. Their fields
             ' are 0 text, 1 image resource, 2 group, 3 size, 4 help text.
@@ -245,10 +247,11 @@ Module ModRibbon
                     oCopy.FlatAppearance.MouseDownBackColor = ModApplication.grey2
 
                     ' Small buttons stack three to a column at y 1, 25 and 49, and the fourth
-                    ' starts a new column. Only the first of each column moves iX, by its own
-                    ' width.
+                    ' starts a new column at iX. Only the first of each column moves iX, by its
+                    ' own width.
                     If ModApplication.Ribbons(iInitial, iIndex, 3) = "Small" Then
                         iSmallCount += 1
+                        If iSmallCount = 1 Then iBreak = iX
                         oButton.Location = New Point(iBreak, iBottom)
                         oButton.TextAlign = ContentAlignment.MiddleLeft
                         oButton.MinimumSize = New Size(120, 24)
