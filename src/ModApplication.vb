@@ -437,9 +437,10 @@ Module ModApplication
         Dim Line As String = ""
         Dim TotalLine As String = ""
         Dim AdoCmd1 As SqlCommand
-        ' Uses the module-level t as the view counter, leaving it at 121 afterwards. Always
-        ' returns an empty string.
+        ' Uses the module-level t as the view counter, leaving it at 121 afterwards. Returns each
+        ' failing query with its error, one to a line, or an empty string.
         t = 0
+        VerifyDatabase = ""
         Dim iItem As Integer
         Do 'verify all view settings
             iItem = 0
@@ -488,9 +489,10 @@ Module ModApplication
                         Try
                             TotalLine = TotalLine & Line
                             AdoCmd1 = New SqlCommand(Line, AdoNet)
-                            AdoCmd1.ExecuteReader()
+                            AdoCmd1.ExecuteReader().Close()
                             Line = ""
                         Catch ex As Exception
+                            VerifyDatabase = VerifyDatabase & Line & ": " & ex.Message & vbCrLf
                         End Try
                     End If
                 End If
@@ -498,7 +500,7 @@ Module ModApplication
             Loop Until iItem > 120
             t = t + 1
         Loop Until t > 120
-        Return ""
+        Return VerifyDatabase
     End Function
 
     Public Function EnumerateViews() As String 'enumerates the views and draws them
@@ -646,7 +648,7 @@ Module ModApplication
                     ' A null type counts as an item, and every other type is a credit. Each line
                     ' is rounded to cents before it is added.
                     If PDBNull(RS("type"), 1) = 1 Then
-                        ItemTotal = ItemTotal + Math.Round(PDBNull(RS("Extended"), 1), 2)
+                        ItemTotal = ItemTotal + Math.Round(PDBNull(RS("Extended"), 0), 2)
                         Category = PDBNull(RS("category"), "")
                         ' Finds "~Category~" in the lookup string and reads the two digits after
                         ' it. With s = "~Labor~01~Parts~02~" and Category "Parts", the match
@@ -668,7 +670,7 @@ Module ModApplication
                         Code(CategoryId, 4) = Code(CategoryId, 4) & Format(PDBNull(RS("Extended"), 0), MoneyFormat) & Chr(13)
                         Code(CategoryId, 7) = Code(CategoryId, 7) + PDBNull(RS("Extended"), 0)
                     Else
-                        CreditTotal = CreditTotal + Math.Round(PDBNull(RS("Extended"), 1), 2)
+                        CreditTotal = CreditTotal + Math.Round(PDBNull(RS("Extended"), 0), 2)
                         ItemCreditArray = ItemCreditArray & PDBNull(RS("Item"), "") & Chr(13)
                         ItemsCreditsArray = ItemsCreditsArray &
                             Format(PDBNull(RS("Extended"), 0), MoneyFormat) & Chr(13)
@@ -697,11 +699,13 @@ Module ModApplication
 
             str = str & "Credits='" & Replace(ItemCreditArray, "'", "''") & "',"
             str = str & "CreditUnit='" & Replace(ItemsCreditsArray, "'", "''") & "',"
-            str = str & "ItemTotal=" & ItemTotal & ",CreditTotal=" & CreditTotal & " "
+            str = str & "ItemTotal=@ItemTotal,CreditTotal=@CreditTotal "
 
             cSQLString = "UPDATE tblcontracts SET " & str & " WHERE id=" & Id
 
             AdoCmd1 = New SqlCommand(cSQLString, AdoNet)
+            AdoCmd1.Parameters.AddWithValue("@ItemTotal", ItemTotal)
+            AdoCmd1.Parameters.AddWithValue("@CreditTotal", CreditTotal)
             AdoCmd1.ExecuteNonQuery()
         End If
     End Sub
