@@ -62,7 +62,7 @@ Module ModCombo
                 ' control gets that row's value and is flagged modified.
                 If Combo.LimitToList = 1 Then
                     For Each Row As DataRow In Combo.Table.Rows
-                        If Combo.Text = Row(0) Then
+                        If Combo.Text = PDBNull(Row(0), "") Then
                             For Each Column As DataColumn In Combo.Table.Columns
                                 Dim x As Object = Combo.Parent.Controls(Column.ColumnName)
                                 If IsNothing(x) = False Then

@@ -45,6 +45,23 @@ Public Class HomeTests
     End Sub
 
     <Fact>
+    Public Sub TheSaveCheckFindsAListValuePastALookupRowWithNoValue()
+        OnUiThread(
+            Sub()
+                Dim View As New MyView
+                Dim Combo As New MyCombo With {.LimitToList = 1, .Table = New DataTable}
+                Combo.Table.Columns.Add("Value1")
+                Combo.Table.Rows.Add(DBNull.Value)
+                Combo.Table.Rows.Add("Tracers")
+                View.Controls.Add(Combo)
+                Combo.Text = "Tracers"
+                Combo.Modified = True
+                View.DefaultControl = Combo
+                Assert.True(ValidateView(View))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub RefreshReloadsTheStoreAndCancelKeepsAnUnsavedChange()
         WithProgram(
             Sub(Window)
