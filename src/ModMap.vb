@@ -62,8 +62,9 @@ Module ModMap
     Function CopyControl(Control As Control) As Bitmap
         Dim Location As Point = Control.PointToScreen(New Point(0, 0))
         Dim Bitmap As New Bitmap(Control.Width, Control.Height)
-        Dim Graphics As Graphics = Graphics.FromImage(Bitmap)
-        Graphics.CopyFromScreen(Location, New Point(0, 0), New Size(Control.Width, Control.Height))
+        Using Graphics As Graphics = Graphics.FromImage(Bitmap)
+            Graphics.CopyFromScreen(Location, New Point(0, 0), New Size(Control.Width, Control.Height))
+        End Using
         Return Bitmap
     End Function
 
@@ -100,12 +101,14 @@ Module ModMap
             Mapbox.FinishX = e.X
             Mapbox.FinishY = e.Y
             ' This also removes the Latitude and Longitude labels and any earlier markers.
+            For Each Removed As Control In Mapbox.Controls.Cast(Of Control).ToArray() : Removed.Dispose() : Next
             Mapbox.Controls.Clear()
             Dim Divisions As Integer = 20
-            Dim W As String = Abs(Mapbox.StartX - Mapbox.FinishX)
-            Dim H As String = Abs(Mapbox.StartY - Mapbox.FinishY)
-            ' Twenty markers, the last one step short of the finish: start 100 and width 200 give
-            ' X 100, 110, up to 290.
+            Dim W As String = Mapbox.FinishX - Mapbox.StartX
+            Dim H As String = Mapbox.FinishY - Mapbox.StartY
+            ' Twenty markers from the start towards the finish, the last one step short of it:
+            ' start 100 and finish 300 give X 100, 110, up to 290; start 300 and finish 100 give X
+            ' 300, 290, down to 110.
             For X = 0 To Divisions - 1
                 Dim Point As Point = New Point(W / Divisions * X + Mapbox.StartX, H / Divisions * X + Mapbox.StartY)
                 Dim Marker As New MyLabel
