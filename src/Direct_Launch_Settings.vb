@@ -390,17 +390,17 @@ Public Class Wiggle
                 Key = "I"c
                 ' For uppercase letters the character code equals the virtual-key code, e.g.
                 ' "I" is 73 (&H49). Lowercase letters would map to other keys.
-                Dim thread1 As New Threading.Thread(New Threading.ThreadStart(Sub() HoldKeyDown(Convert.ToByte(Key), 4)))
-                thread1.Start()
+                Dim thread1 As New Threading.Thread(New Threading.ParameterizedThreadStart(Sub(Pressed) HoldKeyDown(Convert.ToByte(Pressed), 4)))
+                thread1.Start(Key)
                 Key = "O"c
-                Dim thread2 As New Threading.Thread(New Threading.ThreadStart(Sub() HoldKeyDown(Convert.ToByte(Key), 8)))
-                thread2.Start()
+                Dim thread2 As New Threading.Thread(New Threading.ParameterizedThreadStart(Sub(Pressed) HoldKeyDown(Convert.ToByte(Pressed), 8)))
+                thread2.Start(Key)
                 Key = "T"c
-                Dim thread3 As New Threading.Thread(New Threading.ThreadStart(Sub() HoldKeyDown(Convert.ToByte(Key), 12)))
-                thread3.Start()
+                Dim thread3 As New Threading.Thread(New Threading.ParameterizedThreadStart(Sub(Pressed) HoldKeyDown(Convert.ToByte(Pressed), 12)))
+                thread3.Start(Key)
                 Key = "D"c
-                Dim thread4 As New Threading.Thread(New Threading.ThreadStart(Sub() HoldKeyDown(Convert.ToByte(Key), 12)))
-                thread4.Start()
+                Dim thread4 As New Threading.Thread(New Threading.ParameterizedThreadStart(Sub(Pressed) HoldKeyDown(Convert.ToByte(Pressed), 12)))
+                thread4.Start(Key)
             End If
         Next
     End Sub
@@ -416,7 +416,7 @@ Public Class Wiggle
         Dim endTime As Date = Date.Now.AddSeconds(durationInSeconds)
 
         ' press down
-        keybd_event(key, MapVirtualKey(key, MapVirtualKeyMapTypes.MAPVK_VK_TO_CHAR), 0, 0)
+        keybd_event(key, MapVirtualKey(key, MapVirtualKeyMapTypes.MAPVK_VK_TO_VSC), 0, 0)
 
         ' wait here
         While endTime.Subtract(Date.Now).TotalSeconds > 0
