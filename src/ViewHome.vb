@@ -461,7 +461,7 @@ Module ViewHome
         Views(Type, Index, 0) = "Picture"
         Views(Type, Index, 1) = ""
         Views(Type, Index, 2) = PictureBoxSizeMode.Zoom
-        Views(Type, Index, 3) = "Blue Double"
+        Views(Type, Index, 3) = "Green Single"
         Views(Type, Index, 4) = LabelWidth
         Views(Type, Index, 5) = LabelHeight
         Views(Type, Index, 6) = x
@@ -477,7 +477,7 @@ Module ViewHome
         Views(Type, Index, 0) = "Picture"
         Views(Type, Index, 1) = ""
         Views(Type, Index, 2) = PictureBoxSizeMode.Zoom
-        Views(Type, Index, 3) = "Blue Double"
+        Views(Type, Index, 3) = "Green Double"
         Views(Type, Index, 4) = LabelWidth
         Views(Type, Index, 5) = LabelHeight
         Views(Type, Index, 6) = x
@@ -493,7 +493,7 @@ Module ViewHome
         Views(Type, Index, 0) = "Picture"
         Views(Type, Index, 1) = ""
         Views(Type, Index, 2) = PictureBoxSizeMode.Zoom
-        Views(Type, Index, 3) = "Blue Double"
+        Views(Type, Index, 3) = "Freon Style"
         Views(Type, Index, 4) = LabelWidth
         Views(Type, Index, 5) = LabelHeight
         Views(Type, Index, 6) = x
