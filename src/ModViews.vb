@@ -796,7 +796,6 @@ Module ModViews
                         RefreshWorkspace(View)
 
                     Case vbNo
-                        View = GetCurrentView()
                         For i As Integer = 1 To UBound(Views)
                             Views(i).Changed = False
                         Next
