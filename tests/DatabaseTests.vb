@@ -1,5 +1,5 @@
 ''' <summary>
-''' Connecting to the database and logging in (jobs 2, 10).
+''' Connecting to the database and logging in.
 ''' </summary>
 Public Class DatabaseTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The Home view: Save, Refresh, the Game Path picker and Launch (jobs 3, 4, 5, 6).
+''' The Home view: Save, Refresh, the Game Path picker and Launch.
 ''' </summary>
 Public Class HomeTests
 

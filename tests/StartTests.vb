@@ -1,5 +1,5 @@
 ''' <summary>
-''' Start, About and Close (jobs 1, 7, 8) and the licence gate the start runs through.
+''' Start, About, Close and the licence gate the start runs through.
 ''' </summary>
 Public Class StartTests
 

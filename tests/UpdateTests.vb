@@ -1,5 +1,5 @@
 ''' <summary>
-''' Update (job 9), on an activated install without logins, with python's http.server as the update
+''' Update, on an activated install without logins, with python's http.server as the update
 ''' location.
 ''' </summary>
 Public Class UpdateTests
