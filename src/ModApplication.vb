@@ -167,7 +167,7 @@ Module ModApplication
             BorderPane.Name = "Border"
             BorderPane.BackColor = grey5
             BorderPane.Size = New Size(Views(View.Type, Index, 8), Views(View.Type, Index, 9))
-            BorderPane.Location = New Point(Views(View.Type, Index, 10) + 0, Views(View.Type, Index, 11))
+            BorderPane.Location = New Point(Views(View.Type, Index, 10), Views(View.Type, Index, 11))
             Pane = New MyShape
             View.Controls.Add(Pane)
             Pane.Name = "Palette"
@@ -459,10 +459,6 @@ Module ModApplication
                     Views(t, iItem, 0) = "Palette" Or
                     Views(t, iItem, 0) = "mapbrowser" Or
                     Views(t, iItem, 0) = "FileBrowser" Or
-                    Views(t, iItem, 0) = "" Or
-                    Views(t, iItem, 0) = "" Or
-                    Views(t, iItem, 0) = "" Or
-                    Views(t, iItem, 0) = "" Or
                     Views(t, iItem, 0) = "" Then
                 Else
                     ' A plain field name is checked against the view's own table in Views(t, 0,

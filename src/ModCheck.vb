@@ -19,7 +19,7 @@ Module ModCheck
         Label.Visible = PNZ(Views(View.Type, Index, 24), 1)
         ' The label is one pixel shorter than the row's height.
         Label.Size = New Size(Views(View.Type, Index, 4), Views(View.Type, Index, 5) - 1) '-----------Size
-        Label.Location = New Point(X, Views(View.Type, Index, 7) - 0) '--------Position
+        Label.Location = New Point(X, Views(View.Type, Index, 7)) '--------Position
         Label.BringToFront()
         Label.Anchor = PNZ(Views(View.Type, Index, 16), AnchorStyles.Top Or AnchorStyles.Left)
         Label.TextAlign = ContentAlignment.MiddleRight
@@ -36,7 +36,7 @@ Module ModCheck
         Check.Name = Mid(Views(View.Type, Index, 1), InStrRev(Views(View.Type, Index, 1), ".", , 1) + 1) '--------------------field
         Check.Visible = PNZ(Views(View.Type, Index, 24), 1)
         ' The checkbox takes its Y from column 11, while the label takes its Y from column 7.
-        Check.Location = New Point(X + Label.Width + 0, Views(View.Type, Index, 11) + 3) '-----------------------------------------------------Position
+        Check.Location = New Point(X + Label.Width, Views(View.Type, Index, 11) + 3) '-----------------------------------------------------Position
         Check.Size = New Size(16, 16) '-------------------------Size
         Check.BackColor = grey0
         ' Check.Parent is only set after the control is added to the view, so this must stay below

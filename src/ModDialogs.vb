@@ -492,7 +492,6 @@ Module ModDialogs
         Imgo = Image.GetHicon()
         Dialog.Width = 432
         Dialog.Height = 255
-        Dialog.Icon = Icon.FromHandle(Imgo)
 
         Dialog.Text = " Set Color"
         Dialog.Icon = Icon.FromHandle(Imgo)

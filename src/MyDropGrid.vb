@@ -10,7 +10,6 @@ Public Class MyDropGrid
 
         MultiSelect = False
         StandardTab = True
-        MultiSelect = False
 
         ' 21 pixels is the row unit that ModDrop uses to size the panel: 21 per row, capped at 210
         ' (ten rows).
