@@ -158,21 +158,20 @@ Module ModApplication
         Colors.Add(System.Drawing.Color.FromArgb(255, Math.Min(95 + r + w, 255), Math.Min(95 + g + w, 255), Math.Min(95 + b + w, 255)))
         Dim Pane As MyShape = View.Controls("Palette")
         ' On the first call this builds a grey5 border shape and insets the palette 1 pixel on
-        ' each side, so the border shows as a frame. Views(..., 8 to 11) supply width, height,
-        ' left and top.
+        ' each side, so the border shows as a frame. The row's Width, Height, X and Y place them.
         If IsNothing(Pane) Then
             DrawLabel(Index, View)
             Dim BorderPane As New MyShape
             View.Controls.Add(BorderPane)
             BorderPane.Name = "Border"
             BorderPane.BackColor = grey5
-            BorderPane.Size = New Size(Views(View.Type, Index, 8), Views(View.Type, Index, 9))
-            BorderPane.Location = New Point(Views(View.Type, Index, 10), Views(View.Type, Index, 11))
+            BorderPane.Size = New Size(Views(View.Type, Index, Cols.Width), Views(View.Type, Index, Cols.Height))
+            BorderPane.Location = New Point(Views(View.Type, Index, Cols.X), Views(View.Type, Index, Cols.Y))
             Pane = New MyShape
             View.Controls.Add(Pane)
             Pane.Name = "Palette"
-            Pane.Size = New Size(Views(View.Type, Index, 8) - 2, Views(View.Type, Index, 9) - 2)
-            Pane.Location = New Point(Views(View.Type, Index, 10) + 1, Views(View.Type, Index, 11) + 1)
+            Pane.Size = New Size(Views(View.Type, Index, Cols.Width) - 2, Views(View.Type, Index, Cols.Height) - 2)
+            Pane.Location = New Point(Views(View.Type, Index, Cols.X) + 1, Views(View.Type, Index, Cols.Y) + 1)
             For Each c As Color In Colors
                 Dim Panes As New MyShape
                 Pane.Controls.Add(Panes)

@@ -11,10 +11,10 @@ Module ModButton
         ' the button to the view's far edge, and the number says how far short of it to stop.
         Dim Button As New MyButton
         View.Controls.Add(Button) '--------Add the button to the form
-        Dim Width = CInt(Views(View.Type, Index, 8)) '----Load the button's properties
-        Dim Height = CInt(Views(View.Type, Index, 9))
-        Dim X = CInt(Views(View.Type, Index, 10))
-        Dim Y = CInt(Views(View.Type, Index, 11))
+        Dim Width = CInt(Views(View.Type, Index, Cols.Width)) '----Load the button's properties
+        Dim Height = CInt(Views(View.Type, Index, Cols.Height))
+        Dim X = CInt(Views(View.Type, Index, Cols.X))
+        Dim Y = CInt(Views(View.Type, Index, Cols.Y))
         ' With a view 400 high, a button 30 high and Y = -10, Y becomes 360, so the button's
         ' bottom sits 10 px above the view's bottom. X and Y are worked out first because the
         ' stretch sums below use them.
@@ -25,14 +25,14 @@ Module ModButton
         If Height < 1 Then Height = View.Height - Y + 3 + Height '--Top to bottom
         Button.Font = Segoe85 '-------Set the button font
         Button.TabStop = True '------Get the button added to the tab order
-        Button.Name = Views(View.Type, Index, 3)
-        Button.Text = Views(View.Type, Index, 3)
+        Button.Name = Views(View.Type, Index, Cols.Text)
+        Button.Text = Views(View.Type, Index, Cols.Text)
         Button.Size = New Size(Width, Height)
         Button.Location = New Point(X, Y)
         Button.FlatAppearance.BorderSize = PNZ(Views(View.Type, Index, 12), 1) 'Buttons need a white border or an image with a transparent background
         Button.FlatAppearance.BorderColor = Views(View.Type, Index, 13)
         Button.BackColor = Views(View.Type, Index, 6)
-        Button.Anchor = PNZ(Views(View.Type, Index, 16), 5)
+        Button.Anchor = PNZ(Views(View.Type, Index, Cols.Anchor), AnchorStyles.Top Or AnchorStyles.Left)
         Button.BringToFront()
         AddHandler Button.Click, AddressOf ButtonClick
     End Sub
@@ -118,15 +118,15 @@ Module ModButton
                     ' name.
                     Button.Image = My.Resources.ResourceManager.GetObject(Text.tag) '--Extract the image from resources
                 End If
-                ' AnchorStyles values are Top 1, Bottom 2, Left 4 and Right 8. A textbox anchored
-                ' 13 (Top, Left, Right) stretches, so its button is anchored Right to follow the
-                ' textbox's right edge. Any other anchor value keeps the button's default anchor.
+                ' A textbox anchored Top, Left and Right stretches, so its button is anchored Right to
+                ' follow the textbox's right edge. Any other anchor value keeps the button's default
+                ' anchor.
                 Select Case Text.anchor
-                    Case 7
+                    Case AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left
                         Button.Anchor = AnchorStyles.Top Or AnchorStyles.Left
-                    Case 13
+                    Case AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
                         Button.Anchor = AnchorStyles.Top Or AnchorStyles.Right
-                    Case 15
+                    Case AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
                         Button.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Right
                 End Select
                 AddHandler Button.Click, AddressOf OptionButtonClick

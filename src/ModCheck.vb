@@ -10,18 +10,18 @@ Module ModCheck
         Dim Label As New MyLabel
         View.Controls.Add(Label) '--------Add the label to the form
 
-        Dim X = CInt(Views(View.Type, Index, 6)) '----Load the checkbox's properties
+        Dim X = CInt(Views(View.Type, Index, Cols.LabelX)) '----Load the checkbox's properties
         ' With X = -10, a view 400 wide and a label 120 wide, X becomes 250. The 16 px checkbox
         ' then ends 14 px inside the right edge.
-        If X < 0 Then X = View.Width + X - 16 - 4 - Views(View.Type, Index, 4) '--------Left to right, right to left
+        If X < 0 Then X = View.Width + X - 16 - 4 - Views(View.Type, Index, Cols.LabelWidth) '--------Left to right, right to left
         If Views(View.Type, Index, 2) = 1 Then Label.Font = Segoe85Bold '--Set the Label's font
-        Label.Text = Views(View.Type, Index, 3) '--Text
-        Label.Visible = PNZ(Views(View.Type, Index, 24), 1)
+        Label.Text = Views(View.Type, Index, Cols.Text) '--Text
+        Label.Visible = PNZ(Views(View.Type, Index, Cols.Visible), 1)
         ' The label is one pixel shorter than the row's height.
-        Label.Size = New Size(Views(View.Type, Index, 4), Views(View.Type, Index, 5) - 1) '-----------Size
-        Label.Location = New Point(X, Views(View.Type, Index, 7)) '--------Position
+        Label.Size = New Size(Views(View.Type, Index, Cols.LabelWidth), Views(View.Type, Index, Cols.LabelHeight) - 1) '-----------Size
+        Label.Location = New Point(X, Views(View.Type, Index, Cols.LabelY)) '--------Position
         Label.BringToFront()
-        Label.Anchor = PNZ(Views(View.Type, Index, 16), AnchorStyles.Top Or AnchorStyles.Left)
+        Label.Anchor = PNZ(Views(View.Type, Index, Cols.Anchor), AnchorStyles.Top Or AnchorStyles.Left)
         Label.TextAlign = ContentAlignment.MiddleRight
         AddHandler Label.Click, AddressOf LabelClick
 
@@ -30,21 +30,21 @@ Module ModCheck
         View.DataControls.Add(Check, Nothing, Nothing, Nothing)
 
         Label.ParentControl = Check
-        Check.Tag = Views(View.Type, Index, 0) '----------------id
+        Check.Tag = Views(View.Type, Index, Cols.Tag) '----------------id
         ' Keeps only the part after the last ".", so "a.b" gives "b". A field with no dot is kept
         ' whole.
-        Check.Name = Mid(Views(View.Type, Index, 1), InStrRev(Views(View.Type, Index, 1), ".", , 1) + 1) '--------------------field
-        Check.Visible = PNZ(Views(View.Type, Index, 24), 1)
-        ' The checkbox takes its Y from column 11, while the label takes its Y from column 7.
-        Check.Location = New Point(X + Label.Width, Views(View.Type, Index, 11) + 3) '-----------------------------------------------------Position
+        Check.Name = Mid(Views(View.Type, Index, Cols.Reference), InStrRev(Views(View.Type, Index, Cols.Reference), ".", , 1) + 1) '--------------------field
+        Check.Visible = PNZ(Views(View.Type, Index, Cols.Visible), 1)
+        ' The checkbox takes its Y from Cols.Y, while the label takes its Y from Cols.LabelY.
+        Check.Location = New Point(X + Label.Width, Views(View.Type, Index, Cols.Y) + 3) '-----------------------------------------------------Position
         Check.Size = New Size(16, 16) '-------------------------Size
         Check.BackColor = grey0
         ' Check.Parent is only set after the control is added to the view, so this must stay below
         ' that line.
         Check.BackgroundImage = BlendImage(My.Resources.check, Check.Parent.BackColor) '-----------------Make the image blend in with the background color, otherwise it may have a border
         Check.ParentView = View '-----------------------------Provides access to the view
-        Check.Anchor = PNZ(Views(View.Type, Index, 16), AnchorStyles.Top Or AnchorStyles.Left)
-        If InStr(Views(View.Type, Index, 1), ".") > 0 Then Check.Enabled = False '----Disable controls where []. appears in the dictionary field
+        Check.Anchor = PNZ(Views(View.Type, Index, Cols.Anchor), AnchorStyles.Top Or AnchorStyles.Left)
+        If InStr(Views(View.Type, Index, Cols.Reference), ".") > 0 Then Check.Enabled = False '----Disable controls where []. appears in the dictionary field
         Check.BringToFront()
         AddHandler Check.Click, AddressOf CheckClick
         AddHandler Check.Enter, AddressOf CheckEnter

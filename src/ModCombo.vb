@@ -13,19 +13,19 @@ Module ModCombo
         View.Controls.Add(Combo)
         View.DataControls.Add(Combo)
         Label.ParentControl = Combo
-        Combo.Tag = Views(View.Type, Index, 0)
+        Combo.Tag = Views(View.Type, Index, Cols.Tag)
         Combo.Sql = CStr(Views(View.Type, Index, 14))
-        Combo.Name = "" & Views(View.Type, Index, 1)
+        Combo.Name = "" & Views(View.Type, Index, Cols.Reference)
         Combo.LimitToList = Views(View.Type, Index, 12)
         Combo.MaxLength = Views(View.Type, Index, 13)
-        Combo.Visible = PNZ(Views(View.Type, Index, 24), True) 'rare case
+        Combo.Visible = PNZ(Views(View.Type, Index, Cols.Visible), True) 'rare case
         ' The combo is inset inside its cell: 3px at the top, left and bottom, and 22px on the
         ' right. A 200x30 cell gives a 175x24 combo at +3,+3.
-        Combo.Size = New Size(Views(View.Type, Index, 8) - 25, Views(View.Type, Index, 9) - 6)
-        Combo.Location = New Point(Views(View.Type, Index, 10) + 3, Views(View.Type, Index, 11) + 3)
+        Combo.Size = New Size(Views(View.Type, Index, Cols.Width) - 25, Views(View.Type, Index, Cols.Height) - 6)
+        Combo.Location = New Point(Views(View.Type, Index, Cols.X) + 3, Views(View.Type, Index, Cols.Y) + 3)
         Combo.BringToFront()
         ' Hidden combos get no handlers, borders, option button or list data.
-        If PNZ(Views(View.Type, Index, 24), True) = True Then 'TYPE=COMBOS
+        If PNZ(Views(View.Type, Index, Cols.Visible), True) = True Then 'TYPE=COMBOS
             AddHandler Combo.TextChanged, AddressOf ComboChanged
             AddHandler Combo.Enter, AddressOf ComboEnter
             AddHandler Combo.Validated, AddressOf ComboValidated

@@ -14,18 +14,17 @@ Module ModRichText
         View.Controls.Add(TemporaryRichText)
         View.DataControls.Add(TemporaryRichText, Nothing, Nothing, Nothing)
 
-        TemporaryRichText.Tag = Views(View.Type, Index, 0)
+        TemporaryRichText.Tag = Views(View.Type, Index, Cols.Tag)
         ' The text after the last dot becomes the name, e.g. "orders.notes" gives "notes". With no
         ' dot the whole string is used.
-        TemporaryRichText.Name = Mid(Views(View.Type, Index, 1), InStrRev(Views(View.Type, Index, 1), ".") + 1)
-        TemporaryRichText.Visible = PNZ(Views(View.Type, Index, 24), 1)
-        TemporaryRichText.Location = New Point(Views(View.Type, Index, 10) + 3, Views(View.Type, Index, 11) + 3)
-        ' The fallback 5 is Top + Left.
-        TemporaryRichText.Anchor = PNZ(Views(View.Type, Index, 16), 5)
+        TemporaryRichText.Name = Mid(Views(View.Type, Index, Cols.Reference), InStrRev(Views(View.Type, Index, Cols.Reference), ".") + 1)
+        TemporaryRichText.Visible = PNZ(Views(View.Type, Index, Cols.Visible), 1)
+        TemporaryRichText.Location = New Point(Views(View.Type, Index, Cols.X) + 3, Views(View.Type, Index, Cols.Y) + 3)
+        TemporaryRichText.Anchor = PNZ(Views(View.Type, Index, Cols.Anchor), AnchorStyles.Top Or AnchorStyles.Left)
         TemporaryRichText.BackColor = grey0
 
-        Dim TemporaryWidth As Integer = Views(View.Type, Index, 8)
-        Dim TemporaryHeight As Integer = Views(View.Type, Index, 9)
+        Dim TemporaryWidth As Integer = Views(View.Type, Index, Cols.Width)
+        Dim TemporaryHeight As Integer = Views(View.Type, Index, Cols.Height)
 
         ' A width or height below 1 is measured back from the view's far edge. For example, a view
         ' 400 wide, X 13 and width -20 give 367, which becomes 361 after the inset.
@@ -36,7 +35,7 @@ Module ModRichText
         TemporaryRichText.Size = New Size(TemporaryWidth - 6, TemporaryHeight - 6)
 
         ' A dotted source name disables the box.
-        If InStr(Views(View.Type, Index, 1), ".") > 0 Then TemporaryRichText.Enabled = False
+        If InStr(Views(View.Type, Index, Cols.Reference), ".") > 0 Then TemporaryRichText.Enabled = False
 
         TemporaryRichText.BringToFront()
 
@@ -47,7 +46,7 @@ Module ModRichText
         TemporaryShape.BackColor = TemporaryRichText.BackColor
         TemporaryShape.Size = New Size(TemporaryRichText.Width + 4, TemporaryRichText.Height + 4)
         TemporaryShape.Location = New Point(TemporaryRichText.Left - 2, TemporaryRichText.Top - 2)
-        TemporaryShape.Anchor = PNZ(Views(View.Type, Index, 16), 5)
+        TemporaryShape.Anchor = PNZ(Views(View.Type, Index, Cols.Anchor), AnchorStyles.Top Or AnchorStyles.Left)
 
         View.Controls.Add(TemporaryShape)
 
@@ -56,7 +55,7 @@ Module ModRichText
         TemporaryLine.BackColor = grey5
         TemporaryLine.Size = New Size(TemporaryRichText.Width + 6, TemporaryRichText.Height + 6)
         TemporaryLine.Location = New Point(TemporaryRichText.Left - 3, TemporaryRichText.Top - 3)
-        TemporaryLine.Anchor = PNZ(Views(View.Type, Index, 16), 5)
+        TemporaryLine.Anchor = PNZ(Views(View.Type, Index, Cols.Anchor), AnchorStyles.Top Or AnchorStyles.Left)
 
         View.Controls.Add(TemporaryLine)
 

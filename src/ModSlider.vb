@@ -15,12 +15,12 @@ Module ModSlider
         Slider.Maximum = PNZ(Views(View.Type, Index, 15), 11)
         Slider.TickFrequency = 1
 
-        Slider.Size = New Size(Views(View.Type, Index, 8), Views(View.Type, Index, 9))
-        Slider.Location = New Point(Views(View.Type, Index, 10), Views(View.Type, Index, 11))
+        Slider.Size = New Size(Views(View.Type, Index, Cols.Width), Views(View.Type, Index, Cols.Height))
+        Slider.Location = New Point(Views(View.Type, Index, Cols.X), Views(View.Type, Index, Cols.Y))
 
-        ' Name is the text after the last "." in field 1, or all of it when there is no dot;
+        ' Name is the text after the last "." in the Reference, or all of it when there is no dot;
         ' SliderChanged matches it against "@r", "@g", "@b" and "@w".
-        Slider.Name = Mid(Views(View.Type, Index, 1), InStrRev(Views(View.Type, Index, 1), ".") + 1)
+        Slider.Name = Mid(Views(View.Type, Index, Cols.Reference), InStrRev(Views(View.Type, Index, Cols.Reference), ".") + 1)
         AddHandler Slider.ValueChanged, AddressOf SliderChanged
 
         Slider.BringToFront()
