@@ -225,10 +225,10 @@ Module ModApplication
             Dim cSQLString = "Select top 1 Number, setting1, setting2, setting3 From tblClients " &
                 "LEFT OUTER JOIN tblApplication On tblApplication.Id = 100000 " &
                 "order By tblClients.Number desc"
-            Dim mySqlCommand5 As New SqlCommand(cSQLString, AdoNet)
+            Dim mySqlCommand As New SqlCommand(cSQLString, AdoNet)
             Dim mySqlDataReader As SqlDataReader
             Dim Identifier As String = ""
-            mySqlDataReader = mySqlCommand5.ExecuteReader()
+            mySqlDataReader = mySqlCommand.ExecuteReader()
             mySqlDataReader.Read()
             If mySqlDataReader.HasRows Then
                 Dim CurrentIdentifier As String = PDBNull(mySqlDataReader(0), "")

@@ -43,7 +43,7 @@ Module ModDialogs
 
     End Sub
     Public Function DrawDialog(ByVal Type As String, ByVal Title As String, ByVal Text As String, ByVal Image As Image) As DialogResult
-        Dim ImageHeight As Integer = 0, Imgo As Bitmap, Gray As IntPtr
+        Dim ImageHeight As Integer = 0, GreyImage As Bitmap, IconHandle As IntPtr
 
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
@@ -56,10 +56,10 @@ Module ModDialogs
 
         End If
 
-        Imgo = GreyscaleImage(Image, False, 1, ImageHeight)
-        Gray = Imgo.GetHicon()
+        GreyImage = GreyscaleImage(Image, False, 1, ImageHeight)
+        IconHandle = GreyImage.GetHicon()
         Dialog.Text = " " & Title
-        Dialog.Icon = Icon.FromHandle(Gray)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As New MyView
@@ -164,18 +164,18 @@ Module ModDialogs
         If IsNothing(CurrentDialog) Then
             Dim Dialog As New MyDialog
             Dim Button As New MyDialogButton
-            Dim Image As Bitmap, Imgo As IntPtr
+            Dim Image As Bitmap, IconHandle As IntPtr
 
             Image = My.Resources.pricetag16
             If Image.Height > 16 Then
                 Image = TrimImage(Image, 2, 0, 2, 8)
             End If
-            Imgo = Image.GetHicon()
+            IconHandle = Image.GetHicon()
 
             Dialog.Width = 800
             Dialog.Height = 400
             Dialog.Text = " Price List"
-            Dialog.Icon = Icon.FromHandle(Imgo)
+            Dialog.Icon = Icon.FromHandle(IconHandle)
             Dialog.Left = Owner.Left + Owner.Width - Dialog.Width - 20
             Dialog.Top = Owner.Top + Owner.Height - Dialog.Height - 20
             Dialog.OffsetX = Dialog.Left - Owner.Left
@@ -200,14 +200,14 @@ Module ModDialogs
 
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
-        Dim Image As Bitmap, Imgo As IntPtr
+        Dim Image As Bitmap, IconHandle As IntPtr
         Dim Bar As ProgressBar
 
         Image = GreyscaleImage(My.Resources.update, False, 1, 5)
-        Imgo = Image.GetHicon()
+        IconHandle = Image.GetHicon()
 
         Dialog.Text = " Update"
-        Dialog.Icon = Icon.FromHandle(Imgo)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As MyView = DrawView(15, 0, 0, Workspace)
@@ -252,13 +252,13 @@ Module ModDialogs
 
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
-        Dim Image As Bitmap, Imgo As IntPtr
+        Dim Image As Bitmap, IconHandle As IntPtr
 
         Image = GreyscaleImage(My.Resources.activate, False, 1, 5)
-        Imgo = Image.GetHicon()
+        IconHandle = Image.GetHicon()
 
         Dialog.Text = " Activate"
-        Dialog.Icon = Icon.FromHandle(Imgo)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As MyView = DrawView(11, 0, 0, Workspace)
@@ -292,13 +292,13 @@ Module ModDialogs
 
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
-        Dim Image As Bitmap, Imgo As IntPtr
+        Dim Image As Bitmap, IconHandle As IntPtr
 
         Image = GreyscaleImage(My.Resources.connect, False, 1, 4)
-        Imgo = Image.GetHicon()
+        IconHandle = Image.GetHicon()
 
         Dialog.Text = " Connect"
-        Dialog.Icon = Icon.FromHandle(Imgo)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As MyView = DrawView(12, 0, 0, Workspace)
@@ -328,7 +328,7 @@ Module ModDialogs
     End Function
     Public Function DrawDatesDialog() As DialogResult
 
-        Dim Imgo As IntPtr
+        Dim IconHandle As IntPtr
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
         Dim Image As Bitmap
@@ -337,9 +337,9 @@ Module ModDialogs
         If Image.Height > 16 Then
             Image = TrimImage(Image, 2, 0, 2, 8)
         End If
-        Imgo = Image.GetHicon()
+        IconHandle = Image.GetHicon()
         Dialog.Text = "Select Date Range"
-        Dialog.Icon = Icon.FromHandle(Imgo)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As MyView = DrawView(18, 0, 0, Workspace)
@@ -372,12 +372,12 @@ Module ModDialogs
 
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
-        Dim Image As Bitmap, Imgo As IntPtr
+        Dim Image As Bitmap, IconHandle As IntPtr
 
         Image = GreyscaleImage(My.Resources.login, False, 1, 4)
-        Imgo = Image.GetHicon()
+        IconHandle = Image.GetHicon()
         Dialog.Text = "Login"
-        Dialog.Icon = Icon.FromHandle(Imgo)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As MyView = DrawView(13, 0, 0, Workspace)
@@ -412,12 +412,12 @@ Module ModDialogs
     Public Function DrawChangePasswordDialog() As DialogResult
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
-        Dim Image As Bitmap, Imgo As IntPtr
+        Dim Image As Bitmap, IconHandle As IntPtr
 
         Image = GreyscaleImage(My.Resources.login, False, 1, 4)
-        Imgo = Image.GetHicon()
+        IconHandle = Image.GetHicon()
         Dialog.Text = "Change Password"
-        Dialog.Icon = Icon.FromHandle(Imgo)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As MyView = DrawView(14, 0, 0, Workspace)
@@ -449,12 +449,12 @@ Module ModDialogs
 
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
-        Dim Image As Bitmap, Imgo As IntPtr
+        Dim Image As Bitmap, IconHandle As IntPtr
 
         Image = GreyscaleImage(My.Resources.sharedfolder, False, 1, 4)
-        Imgo = Image.GetHicon()
+        IconHandle = Image.GetHicon()
         Dialog.Text = "Shared Folders"
-        Dialog.Icon = Icon.FromHandle(Imgo)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As MyView = DrawView(16, 0, 0, Workspace)
@@ -484,17 +484,17 @@ Module ModDialogs
     Public Function DrawColorDialog() As DialogResult
         Dim Dialog As New MyDialog
         Dim Button As New MyDialogButton
-        Dim Image As Bitmap = My.Resources.colors, Imgo As IntPtr
+        Dim Image As Bitmap = My.Resources.colors, IconHandle As IntPtr
 
         If Image.Height > 16 Then
             Image = TrimImage(Image, 2, 0, 2, 8)
         End If
-        Imgo = Image.GetHicon()
+        IconHandle = Image.GetHicon()
         Dialog.Width = 432
         Dialog.Height = 255
 
         Dialog.Text = " Set Color"
-        Dialog.Icon = Icon.FromHandle(Imgo)
+        Dialog.Icon = Icon.FromHandle(IconHandle)
 
         Dim Workspace As MyWorkspace = Dialog.Controls("Workspace")
         Dim View As MyView = DrawView(17, 0, 0, Workspace)
@@ -724,7 +724,7 @@ Module ModDialogs
     Public Function SaveDialog(View As MyView, Prompt As Boolean) As MsgBoxResult
 
 
-        Dim strUpdate As String = "", strValues As String = "", strCriteria As String = "", strFields As String = "", strValueFields As String = "", strDescFields As String = ""
+        Dim strValue As String = "", strName As String = "", strCriteria As String = "", strFields As String = "", strValueFields As String = "", strDescFields As String = ""
 
         Dim strDesc As String = Views(View.Type, 0, 0)
         Dim strtable As String = Views(View.Type, 0, 3)
@@ -737,19 +737,19 @@ Module ModDialogs
 
             SaveSettings(View)
             For Each c As Object In View.DataControls
-                strValues = c.Name
-                If strValues <> "" And Left(strValues, 1) <> "@" And c.Modified = True Then
-                    strUpdate = c.Text
-                    If c.Tag = "password" Then strUpdate = SHA256(strUpdate)
+                strName = c.Name
+                If strName <> "" And Left(strName, 1) <> "@" And c.Modified = True Then
+                    strValue = c.Text
+                    If c.Tag = "password" Then strValue = SHA256(strValue)
                     Dim strParam As String = "@p" & cmdSave.Parameters.Count
-                    If String.IsNullOrEmpty(strUpdate) Then
+                    If String.IsNullOrEmpty(strValue) Then
                         cmdSave.Parameters.AddWithValue(strParam, DBNull.Value)
                     Else
-                        cmdSave.Parameters.AddWithValue(strParam, strUpdate)
+                        cmdSave.Parameters.AddWithValue(strParam, strValue)
                     End If
                     strValueFields += strParam & ","
-                    strDescFields += strValues & ", "
-                    strFields += (strValues & "=" & strParam & ",")
+                    strDescFields += strName & ", "
+                    strFields += (strName & "=" & strParam & ",")
                     c.modified = False
 
                 End If

@@ -29,7 +29,7 @@ Module ModDrop
 
         If IsNothing(Panel) Then
 
-            Dim Points As Integer
+            Dim LastColumn As Integer
             Dim Grid As MyDropGrid
             Dim Border As MyView
             Dim TableData As New DataSet
@@ -97,11 +97,11 @@ Module ModDrop
                 AddHandler Grid.CellMouseEnter, New DataGridViewCellEventHandler(AddressOf CellEnter)
                 AddHandler Grid.CellMouseLeave, New DataGridViewCellEventHandler(AddressOf CellLeave)
 
-                Points = Data.Columns.Count - 1
+                LastColumn = Data.Columns.Count - 1
 
                 ' Every column is as wide as the panel, so only the first shows. The rest still
                 ' exist so DropClick can copy them into same-named fields.
-                For i As Integer = 0 To Points
+                For i As Integer = 0 To LastColumn
 
                     Dim myColumn As New MyDropColumn
                     Dim myCell As New MyDropCell
@@ -179,7 +179,7 @@ Module ModDrop
         Dim Grid As MyDropGrid
         Dim myView As MyView
         Dim Table As DataTable
-        Dim Points As Integer
+        Dim LastColumn As Integer
 
         Dim TableData As New DataSet
         Dim DataAdapt As SqlDataAdapter
@@ -209,9 +209,9 @@ Module ModDrop
         AddHandler Grid.CellMouseEnter, New DataGridViewCellEventHandler(AddressOf CellEnter)
         AddHandler Grid.CellMouseLeave, New DataGridViewCellEventHandler(AddressOf CellLeave)
 
-        Points = Table.Columns.Count - 1
+        LastColumn = Table.Columns.Count - 1
 
-        For i As Integer = 0 To Points
+        For i As Integer = 0 To LastColumn
 
             Dim myColumn As New MyDropColumn
             Dim myCell As New MyDropCell
@@ -249,7 +249,7 @@ Module ModDrop
         Dim myView = CType(myCombo.Parent, MyView)
 
         Dim myObj As Object
-        Dim myTextPDB As String
+        Dim myValue As String
 
         myCombo.Initialising = True
 
@@ -283,9 +283,9 @@ Module ModDrop
 
                 End Select
 
-                myTextPDB = PDBNull(myGrid.SelectedRows(0).Cells(i).Value, "")
+                myValue = PDBNull(myGrid.SelectedRows(0).Cells(i).Value, "")
 
-                Select Case myTextPDB
+                Select Case myValue
 
                     ' These rows copy a group of fields from another person instead of writing
                     ' their own text. Select Case follows Option Compare Text, so case is ignored.
@@ -294,7 +294,7 @@ Module ModDrop
                         ' "Copy From Next Of Kin" becomes the prefix "NextOfKin". A combo named
                         ' "NextOfKinStreet1" gives the target prefix "NextOfKin", while a bare
                         ' "Informant" stays as is.
-                        Dim myName = Replace(Replace(myTextPDB, "Copy From ", ""), " ", "")
+                        Dim myName = Replace(Replace(myValue, "Copy From ", ""), " ", "")
                         Dim myAddress = Replace(myCombo.Name, "Street1", "")
                         Dim myFields As Object()
 
@@ -323,7 +323,7 @@ Module ModDrop
                     Case Else
                         With myObj
                             .initialising = True
-                            .Text = myTextPDB
+                            .Text = myValue
                             .modified = True
                             .initialising = False
 

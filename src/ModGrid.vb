@@ -48,17 +48,17 @@ Module ModGrid
         '############################
         '|Open the Children dependant on the Grid Type when double clicked on
         '############################
-        Dim Child, ClientId As Integer
+        Dim Child, Command As Integer
 
         Child = Views(Grid.View, Grid.Index, 7)
-        ClientId = Views(Grid.View, Grid.Index, 6)
+        Command = Views(Grid.View, Grid.Index, 6)
 
         '############################
         '| only works if the Current Row exists in the database
         '############################
         If Grid.RowCount > 0 And Grid.SelectedCells.Count > 0 Then
             Dim thisRow As DataGridViewRow = Grid.SelectedCells(0).OwningRow
-            Select Case ClientId
+            Select Case Command
                 Case 0, 2
 
                 Case 1

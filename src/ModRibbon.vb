@@ -17,12 +17,12 @@ Module ModRibbon
     Public Sub SetRibbon(Enabled As String)
 
         Dim index As Integer
-        Dim oCopy As Panel
+        Dim oRibbon As Panel
         Dim oControl As Control
-        Dim oRibbonButton As MyButton, oPair As MyButton
-        Dim oRibbons As Panel = FormWorkspaces.Controls("TabBar")
+        Dim oRibbonButton As MyButton, oTab As MyButton
+        Dim oTabBar As Panel = FormWorkspaces.Controls("TabBar")
 
-        Dim mpRibbonButtons(0) As MyButton
+        Dim RibbonButtons(0) As MyButton
 
         If Enabled = "False" Then Exit Sub
 
@@ -31,23 +31,23 @@ Module ModRibbon
         Enabled = LCase(Enabled) & LCase(EnabledButtons)
 
         ' Each tab button has the same name as its ribbon panel.
-        For Each oPair In oRibbons.Controls
+        For Each oTab In oTabBar.Controls
 
-            oCopy = FormWorkspaces.Controls(oPair.Name)
+            oRibbon = FormWorkspaces.Controls(oTab.Name)
 
-            For Each oControl In oCopy.Controls
+            For Each oControl In oRibbon.Controls
 
                 ' Greyed copies have an empty name, so only the live buttons are walked and each
                 ' pair is handled once.
                 If TypeOf oControl Is MyButton And oControl.Name <> "" Then
                     oRibbonButton = oControl
-                    ReDim Preserve mpRibbonButtons(UBound(mpRibbonButtons) + 1)
+                    ReDim Preserve RibbonButtons(UBound(RibbonButtons) + 1)
                     ' A button counts as enabled only when its cleaned name appears in the list
                     ' with a tilde on both sides.
                     If InStr(Enabled, "~" & oRibbonButton.Name & "~") > 0 Then
-                        mpRibbonButtons(UBound(mpRibbonButtons)) = oRibbonButton
+                        RibbonButtons(UBound(RibbonButtons)) = oRibbonButton
                     Else
-                        mpRibbonButtons(UBound(mpRibbonButtons)) = oRibbonButton.DisabledButton
+                        RibbonButtons(UBound(RibbonButtons)) = oRibbonButton.DisabledButton
                     End If
                 End If
 
@@ -57,15 +57,15 @@ Module ModRibbon
 
         ' Slot 0 is never filled. A button and its copy share one location, so bringing either to
         ' the front is what shows it as enabled or greyed.
-        For index = 1 To UBound(mpRibbonButtons)
-            mpRibbonButtons(index).BringToFront()
+        For index = 1 To UBound(RibbonButtons)
+            RibbonButtons(index).BringToFront()
         Next
 
     End Sub
 
     Public Sub SetRibbonBar(Tab As String)
 
-        Dim oPair As Button
+        Dim oTab As Button
         Dim iIndex As Integer = 0
 
         Do
@@ -77,20 +77,20 @@ Module ModRibbon
         FormWorkspaces.Controls(Tab).Visible = True
         FormWorkspaces.Controls(Tab).BringToFront()
 
-        For Each oPair In FormWorkspaces.Controls("TabBar").Controls
-            If oPair.Name = Tab Then
+        For Each oTab In FormWorkspaces.Controls("TabBar").Controls
+            If oTab.Name = Tab Then
                 ' The chosen tab is one pixel taller and uses the ribbon's grey2, so it joins the
                 ' panel below. Its hover and press colours stay grey2, so it gives no hover
                 ' feedback.
-                oPair.BackColor = grey2
-                oPair.Size = New Size(oPair.Size.Width, 26)
-                oPair.FlatAppearance.MouseOverBackColor = grey2
-                oPair.FlatAppearance.MouseDownBackColor = grey2
+                oTab.BackColor = grey2
+                oTab.Size = New Size(oTab.Size.Width, 26)
+                oTab.FlatAppearance.MouseOverBackColor = grey2
+                oTab.FlatAppearance.MouseDownBackColor = grey2
             Else
-                oPair.BackColor = grey3
-                oPair.Size = New Size(oPair.Size.Width, 25)
-                oPair.FlatAppearance.MouseOverBackColor = Blue2
-                oPair.FlatAppearance.MouseDownBackColor = Blue3
+                oTab.BackColor = grey3
+                oTab.Size = New Size(oTab.Size.Width, 25)
+                oTab.FlatAppearance.MouseOverBackColor = Blue2
+                oTab.FlatAppearance.MouseDownBackColor = Blue3
             End If
         Next
 
@@ -101,15 +101,15 @@ Module ModRibbon
         Dim iX As Integer = 10
         Dim iItemWidth As Integer = 100
         Dim iItemHeight As Integer = 25
-        Dim oRibbonBarButton As MyRibbonBar = New MyRibbonBar
-        Dim oRibbonBarPair As MyButton
+        Dim oTabBar As MyRibbonBar = New MyRibbonBar
+        Dim oTab As MyButton
 
-        FormWorkspaces.Controls.Add(oRibbonBarButton)
+        FormWorkspaces.Controls.Add(oTabBar)
 
-        oRibbonBarButton.Name = "TabBar"
-        oRibbonBarButton.Location = New Point(0, 0)
-        oRibbonBarButton.MinimumSize = New Size(300, 10)
-        oRibbonBarButton.Size = New Size(FormWorkspaces.Width, 30)
+        oTabBar.Name = "TabBar"
+        oTabBar.Location = New Point(0, 0)
+        oTabBar.MinimumSize = New Size(300, 10)
+        oTabBar.Size = New Size(FormWorkspaces.Width, 30)
 
         ' Only the first four ribbons get tabs. A tab's name matches its panel name, which
         ' SetRibbonBar and SetRibbon use to find that panel.
@@ -117,18 +117,18 @@ Module ModRibbon
 
             If Ribbons(iIndex, 0, 0) <> "" Then
 
-                oRibbonBarPair = New MyButton
-                oRibbonBarPair.Name = Ribbons(iIndex, 0, 0)
-                oRibbonBarPair.AutoSize = False
-                oRibbonBarPair.Text = Ribbons(iIndex, 0, 0)
-                oRibbonBarPair.Location = New Point(0, 0)
-                oRibbonBarPair.Size = New Size(iItemWidth, iItemHeight)
-                oRibbonBarPair.ForeColor = grey8
-                oRibbonBarPair.TextAlign = ContentAlignment.MiddleCenter
-                oRibbonBarPair.Margin = New Padding(0, 4, 1, 0)
-                oRibbonBarPair.Font = Segoe9
-                AddHandler oRibbonBarPair.Click, AddressOf RibbonBarClick
-                FormWorkspaces.Controls("TabBar").Controls.Add(oRibbonBarPair)
+                oTab = New MyButton
+                oTab.Name = Ribbons(iIndex, 0, 0)
+                oTab.AutoSize = False
+                oTab.Text = Ribbons(iIndex, 0, 0)
+                oTab.Location = New Point(0, 0)
+                oTab.Size = New Size(iItemWidth, iItemHeight)
+                oTab.ForeColor = grey8
+                oTab.TextAlign = ContentAlignment.MiddleCenter
+                oTab.Margin = New Padding(0, 4, 1, 0)
+                oTab.Font = Segoe9
+                AddHandler oTab.Click, AddressOf RibbonBarClick
+                FormWorkspaces.Controls("TabBar").Controls.Add(oTab)
 
                 iX = iX + iItemWidth + 1
 

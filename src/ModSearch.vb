@@ -8,7 +8,7 @@ Public Class MySearch
     ''' This walks directories, not files, depth-first on a stack. It returns folders whose names
     ''' end with Search, but never the start folder itself.
     ''' </summary>
-    Shared Function GetFilesRecursive(ByVal initial As String, ByVal Search As String) As List(Of String)
+    Shared Function GetFoldersRecursive(ByVal initial As String, ByVal Search As String) As List(Of String)
 
         Dim result As List(Of String) = New List(Of String)
         Dim stack As New Stack(Of String)
@@ -55,7 +55,7 @@ Module ModSearch
 
     Public Sub Search()
 
-        Dim result As List(Of String) = MySearch.GetFilesRecursive("C:\", "res_mods")
+        Dim result As List(Of String) = MySearch.GetFoldersRecursive("C:\", "res_mods")
 
         For Each directoryName As String In result
             Console.WriteLine(directoryName)

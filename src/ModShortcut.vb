@@ -153,16 +153,16 @@ Module ModShortcut
 
     Public Sub DragShortcutClick(Button As ToolStripMenuItem, e As EventArgs)
 
-        Dim sender As MyShortcut = CType(Button.GetCurrentParent(), MyShortcut)
-        Dim i As DataGridViewCellEventArgs = New DataGridViewCellEventArgs(0, 0)
-        Dim Grid As MyGrid = CType(Control.FromHandle(sender.ParentHandle), MyGrid)
+        Dim Shortcut As MyShortcut = CType(Button.GetCurrentParent(), MyShortcut)
+        Dim Cell As DataGridViewCellEventArgs = New DataGridViewCellEventArgs(0, 0)
+        Dim Grid As MyGrid = CType(Control.FromHandle(Shortcut.ParentHandle), MyGrid)
         ' This resolves before the Select, so even "Select" needs the grid to sit inside the
         ' chain MyView, then MyWorkspace, then MyDialog, or the cast throws.
         Dim Popup As MyDialog = CType(CType(CType(Grid.Parent, MyView).Parent, MyWorkspace).Parent, MyDialog)
 
         Select Case Button.Text
             ' The arguments name column 0, row 0, not the cell under the cursor.
-            Case "Select" : CellDoubleClick(Grid, i)
+            Case "Select" : CellDoubleClick(Grid, Cell)
             Case "Close" : Popup.Dispose()
         End Select
 
@@ -241,17 +241,17 @@ Module ModShortcut
 
     Public Sub GridShortcutClick(Button As ToolStripMenuItem, e As EventArgs)
 
-        Dim sender As MyShortcut = CType(Button.GetCurrentParent(), MyShortcut)
+        Dim Shortcut As MyShortcut = CType(Button.GetCurrentParent(), MyShortcut)
         ' "Open" passes column 0, row 0, not the clicked cell.
-        Dim i As DataGridViewCellEventArgs = New DataGridViewCellEventArgs(0, 0)
+        Dim Cell As DataGridViewCellEventArgs = New DataGridViewCellEventArgs(0, 0)
         ' ParentHandle must be the grid's handle, set by whoever shows this menu, or the cast
         ' fails.
-        Dim Grid As MyGrid = CType(Control.FromHandle(sender.ParentHandle), MyGrid)
+        Dim Grid As MyGrid = CType(Control.FromHandle(Shortcut.ParentHandle), MyGrid)
         Dim View As MyView = CType(Grid.Parent, MyView)
 
         Select Case Button.Text
             Case "New" : NewRecord()
-            Case "Open" : CellDoubleClick(Grid, i)
+            Case "Open" : CellDoubleClick(Grid, Cell)
             Case "Delete" : DeleteRecord()
             Case "Close" : CloseWorkspace(Nothing, Nothing)
         End Select
@@ -387,8 +387,8 @@ Module ModShortcut
 
         If GetConn() Then
             Try
-                Dim st As String = "SELECT Value1 FROM tblGeneral WHERE deleted = 0 AND type = 8"
-                Dim SqlCommand As SqlCommand = New SqlCommand(st, AdoNet)
+                Dim Sql As String = "SELECT Value1 FROM tblGeneral WHERE deleted = 0 AND type = 8"
+                Dim SqlCommand As SqlCommand = New SqlCommand(Sql, AdoNet)
                 ' Any exception is caught and ignored, so failures here never stop start-up.
                 SqlCommand.ExecuteReader().Close()
             Catch ex As Exception

@@ -743,9 +743,9 @@ Module ModViews
     ''' </summary>
     Public Function SaveView(Optional Prompt As Boolean = True) As MsgBoxResult
         Dim Result As MsgBoxResult = MsgBoxResult.Yes
-        ' This local array hides the module-level Views table inside SaveView. Slot 0 stays empty
-        ' and changed views start at 1, so UBound(Views) > 0 means at least one view changed.
-        Dim Views(0 To 0) As MyView
+        ' Slot 0 stays empty and changed views start at 1, so UBound(ChangedViews) > 0 means at least
+        ' one view changed.
+        Dim ChangedViews(0 To 0) As MyView
         Dim View As MyView = GetCurrentView()
         Dim Workspace As MyWorkspace = GetCurrentWorkspace()
 
@@ -757,22 +757,22 @@ Module ModViews
                     If View.Changed Then
                         ' Two levels are scanned: the workspace's views and their direct child
                         ' views. The array grows by one for each changed view.
-                        ReDim Preserve Views(0 To UBound(Views) + 1)
-                        Views(UBound(Views)) = View
+                        ReDim Preserve ChangedViews(0 To UBound(ChangedViews) + 1)
+                        ChangedViews(UBound(ChangedViews)) = View
                     End If
                     For Each k As Control In j.Controls
                         If k.GetType = GetType(MyView) Then
                             View = k
                             If View.Changed Then
-                                ReDim Preserve Views(0 To UBound(Views) + 1)
-                                Views(UBound(Views)) = View
+                                ReDim Preserve ChangedViews(0 To UBound(ChangedViews) + 1)
+                                ChangedViews(UBound(ChangedViews)) = View
                             End If
                         End If
                     Next
                 End If
             Next
 
-            If UBound(Views) > 0 Then
+            If UBound(ChangedViews) > 0 Then
                 If Prompt Then
                     Result = DrawDialog("YesNoCancel", "Save", "Save record?", My.Resources.savefile)
                 End If
@@ -781,8 +781,8 @@ Module ModViews
                         View = GetCurrentView()
                         ' Views are saved in scan order, so a parent view is inserted before its
                         ' children are saved.
-                        For i As Integer = 1 To UBound(Views)
-                            SaveRecord(Views(i))
+                        For i As Integer = 1 To UBound(ChangedViews)
+                            SaveRecord(ChangedViews(i))
                         Next
                         SaveSettings(View)
                         ' RefreshView calls SaveView again. SaveRecord has already cleared Changed
@@ -796,8 +796,8 @@ Module ModViews
                         RefreshWorkspace(View)
 
                     Case vbNo
-                        For i As Integer = 1 To UBound(Views)
-                            Views(i).Changed = False
+                        For i As Integer = 1 To UBound(ChangedViews)
+                            ChangedViews(i).Changed = False
                         Next
                 End Select
             End If
@@ -817,7 +817,7 @@ Module ModViews
         Dim Title As String = Views(View.Type, 0, 0)
         Dim Target As String = Views(View.Type, 0, 3)
         ' Column 6 is written to the type column of a new row.
-        Dim DefaultName As Integer = Views(View.Type, 0, 6)
+        Dim DefaultType As Integer = Views(View.Type, 0, 6)
 
         If GetConn() Then
             Control = View.Parent
@@ -879,7 +879,7 @@ Module ModViews
                     ' follow them directly. For two edited fields this gives "(A, B, type, keyId,
                     ' Created, CreatedBy, Modified, ModifiedBy)" and "(@p0,@p1,<column
                     ' 6>,<KeyId>,@Now,@User,@Now,@User)".
-                    Data = "(" & Data & DefaultName & "," & View.KeyId & ",@Now,@User,@Now,@User" & ")"
+                    Data = "(" & Data & DefaultType & "," & View.KeyId & ",@Now,@User,@Now,@User" & ")"
                     Sql = "INSERT INTO " & Views(View.Type, 0, 3) & Fields & " OUTPUT INSERTED.Id VALUES " & Data
                     Dim Cmd As New SqlClient.SqlCommand(Sql, AdoNet)
                     Cmd.Parameters.AddRange(Params.ToArray)
@@ -1029,9 +1029,9 @@ Module ModViews
     Private Sub ViewDragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs)
         If e.Data.GetDataPresent(GetType(DataGridViewRow)) Then
 
-            Dim iRow As DataGridViewRow = e.Data.GetData(GetType(DataGridViewRow))
+            Dim Row As DataGridViewRow = e.Data.GetData(GetType(DataGridViewRow))
             Dim oView As MyView = sender
-            AddProperty(oView, iRow)
+            AddProperty(oView, Row)
 
         End If
     End Sub
