@@ -131,21 +131,6 @@ Module ModApplication
     Sub DrawPalette(Index As Integer, View As MyView) 'draws the color palette
         Dim x As Integer = 0
         Dim Colors As New Collection
-        Dim rc As MySlider = View.Controls("@R")
-        Dim gs As MySlider = View.Controls("@G")
-        Dim bs As MySlider = View.Controls("@B")
-        Dim ws As MySlider = View.Controls("@W")
-        If Not IsNothing(rc) Then
-            Dim a = rc.Value
-            Dim br = gs.Value
-            Dim cr = bs.Value
-            Dim w = ws.Value
-        Else
-            Dim a As Integer = GetKey("R", 0)
-            Dim br As Integer = GetKey("G", 0)
-            Dim cr As Integer = GetKey("B", 0)
-            Dim w As Integer = GetKey("W", 0)
-        End If
         Colors.Add(System.Drawing.Color.FromArgb(255, Math.Max(Math.Min(252 + r + w, 255), 252), Math.Max(Math.Min(252 + g + w, 255), 252), Math.Max(Math.Min(252 + b + w, 255), 252)))
         Colors.Add(System.Drawing.Color.FromArgb(255, Math.Min(245 + r + w, 255), Math.Min(245 + g + w, 255), Math.Min(245 + b + w, 255)))
         Colors.Add(System.Drawing.Color.FromArgb(255, Math.Min(235 + r + w, 255), Math.Min(235 + g + w, 255), Math.Min(235 + b + w, 255)))

@@ -55,7 +55,6 @@ Module ModCombo
     Public Function ComboValidated(sender As Object, e As System.EventArgs) As Boolean
         If sender.GetType = GetType(MyCombo) Then
             Dim Combo As MyCombo = CType(sender, MyCombo)
-            Dim BC As MyButton = CType(Combo.OptionButton, MyButton)
             ' Skipped while Initialising is set, so only edits count.
             If Combo.Modified = True And Combo.Initialising = False Then
                 ' Column names are matched to control names on the same view. Each matching

@@ -627,7 +627,6 @@ Module ModDialogs
     Public Sub Login(ByVal View As MyView)
 
         Dim Dialog As MyDialog = View.Parent.Parent
-        Dim Footer As Panel = Dialog.Controls("Footer")
         Dim Username As String = View.Controls("Username").Text
         Dim Password As String = View.Controls("Password").Text
         Dim strCriteria As String, cmdLogin As SqlCommand, Reader As SqlDataReader
@@ -671,7 +670,6 @@ Module ModDialogs
     End Sub
     Public Sub ChangePassword(ByVal View As MyView)
 
-        Dim Footer As Panel = CType(View.Parent.Parent, MyDialog).Controls("Footer")
         Dim Current As String = View.Controls("current").Text
         Dim NewPassword As String = View.Controls("new").Text
         Dim Verify As String = View.Controls("verify").Text
@@ -726,7 +724,6 @@ Module ModDialogs
 
         Dim strValue As String = "", strName As String = "", strCriteria As String = "", strFields As String = "", strValueFields As String = "", strDescFields As String = ""
 
-        Dim strDesc As String = Views(View.Type, 0, 0)
         Dim strtable As String = Views(View.Type, 0, 3)
         Dim intTypeId As Integer = Views(View.Type, 0, 12)
         Dim Workspace As MyWorkspace = View.Parent

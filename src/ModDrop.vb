@@ -234,7 +234,6 @@ Module ModDrop
     End Sub
 
     Public Sub CellLeave(sender As Object, e As DataGridViewCellEventArgs)
-        Dim myGrid As MyDropGrid = CType(sender, MyDropGrid)
     End Sub
 
     ''' <summary>
@@ -261,28 +260,6 @@ Module ModDrop
 
                 ' The writes below are late-bound, so every target needs initialising, Text and
                 ' modified members.
-                Select Case myObj.Tag
-
-                    Case "textbox", "datebox", "timebox", "moneybox", "decimalbox", "integerbox", "phonebox"
-                        myObj = CType(myObj, MyText)
-
-                    Case "combobox"
-                        myObj = CType(myObj, MyCombo)
-
-                    Case "richtext"
-                        myObj = CType(myObj, MyRichText)
-
-                    Case "password"
-                        myObj = CType(myObj, MyText)
-
-                    Case "radiogroup"
-                        myObj = CType(myObj, MyRadioGroup)
-
-                    Case "checkbox"
-                        myObj = CType(myObj, MyCheckBox)
-
-                End Select
-
                 myValue = PDBNull(myGrid.SelectedRows(0).Cells(i).Value, "")
 
                 Select Case myValue

@@ -429,11 +429,6 @@ Module ModGrid
                     Grid.CurrentCell = Grid.Item(0, 0)
                 End Try
             End If
-
-            If Grid.SelectedCells.Count > 0 Then
-                Dim targetRow As Long = Grid.FirstDisplayedScrollingRowIndex
-                Dim currentRow As Long = Grid.SelectedCells(0).RowIndex
-            End If
         End If
 
     End Sub
@@ -637,7 +632,7 @@ Module ModGrid
 
         If GetConn() And Not IsNothing(sql) Then
             RemoveHandler ThisGrid.CellValueChanged, AddressOf SaveGrid
-            Dim UpdateSql As String, FieldSql As String, ValueSql As String, KeyId As Long, Confirm As Boolean
+            Dim UpdateSql As String, FieldSql As String, ValueSql As String, KeyId As Long
             '############################
             '|Password check
             'KeyId is set dependant on the level and whether it is a client card or a worksheet
@@ -900,7 +895,6 @@ Module ModGrid
     End Sub
 
     Private Sub GridDragEnter(sender As Object, e As DragEventArgs)
-        Dim thisGrid As MyGrid = sender
         '########################
         '| Check that the data being dragged is the correct type
         '|Permit valid drops
@@ -913,7 +907,6 @@ Module ModGrid
     End Sub
 
     Sub GridDragFeedback(sender As Object, e As GiveFeedbackEventArgs)
-        Dim thisGrid As MyGrid = sender
         '####################
         '| Change the Icon to a Plus if the drag is a Copy
         '####################

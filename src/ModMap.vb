@@ -80,13 +80,10 @@ Module ModMap
     End Sub
 
     Sub MapMouseMove(sender As Object, e As MouseEventArgs)
-        Dim Mapbox As MyMapBox = CType(sender, MyMapBox)
     End Sub
 
     Sub MapMouseClick(sender As Object, e As MouseEventArgs)
         Dim Mapbox As MyMapBox = CType(sender, MyMapBox)
-        Dim lblLatitude As MyLabel = Mapbox.Controls("Latitude")
-        Dim lblLongitude As MyLabel = Mapbox.Controls("Longitude")
         ' Clicks cycle: the first sets the start, the second sets the finish and draws markers,
         ' the third starts over. A click at X = 0 leaves the start unset.
         If Mapbox.StartX = 0 And Mapbox.FinishX = 0 Then
@@ -104,8 +101,8 @@ Module ModMap
             For Each Removed As Control In Mapbox.Controls.Cast(Of Control).ToArray() : Removed.Dispose() : Next
             Mapbox.Controls.Clear()
             Dim Divisions As Integer = 20
-            Dim W As String = Mapbox.FinishX - Mapbox.StartX
-            Dim H As String = Mapbox.FinishY - Mapbox.StartY
+            Dim W As Double = Mapbox.FinishX - Mapbox.StartX
+            Dim H As Double = Mapbox.FinishY - Mapbox.StartY
             ' Twenty markers from the start towards the finish, the last one step short of it:
             ' start 100 and finish 300 give X 100, 110, up to 290; start 300 and finish 100 give X
             ' 300, 290, down to 110.

@@ -330,8 +330,6 @@ Module ModRibbon
 
     Public Sub CloseRibbonHelp(sender As Object, e As EventArgs)
 
-        Dim TemporaryPanel As Panel = CType(CType(sender, MyButton).Parent, Panel)
-
     End Sub
 
     Public Sub SetDefaultButtons()

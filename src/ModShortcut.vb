@@ -120,14 +120,8 @@ Module ModShortcut
         Dim item As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
         Dim sourceMenu As ContextMenuStrip = CType(item.GetCurrentParent(), ContextMenuStrip)
         ' Declared as Object so that Cut, Copy, Paste and Undo bind late on either text type.
-        Dim Text As Object = sourceMenu.SourceControl
         ' Unlike the other handlers, this target comes from SourceControl, not ParentHandle.
-        ' The comparison ignores case.
-        If sourceMenu.SourceControl.Tag = "richtext" Then
-            Text = CType(Text, MyRichText)
-        Else
-            Text = CType(Text, MyText)
-        End If
+        Dim Text As Object = sourceMenu.SourceControl
 
         Select Case item.Text
             Case "Cut" : Text.Cut()
@@ -247,7 +241,6 @@ Module ModShortcut
         ' ParentHandle must be the grid's handle, set by whoever shows this menu, or the cast
         ' fails.
         Dim Grid As MyGrid = CType(Control.FromHandle(Shortcut.ParentHandle), MyGrid)
-        Dim View As MyView = CType(Grid.Parent, MyView)
 
         Select Case Button.Text
             Case "New" : NewRecord()
@@ -370,8 +363,6 @@ Module ModShortcut
 
     Public Sub EventShortcutClick(Button As ToolStripMenuItem, e As EventArgs)
 
-        Dim Shortcut As ContextMenuStrip = CType(Button.GetCurrentParent(), ContextMenuStrip)
-        Dim Grid As DataGridViewCellEventArgs = New DataGridViewCellEventArgs(0, 0)
         Select Case Button.Text
             Case "Close" : CloseWorkspace(Nothing, Nothing)
         End Select

@@ -280,7 +280,6 @@ Module ModViews
 
         If Not IsNothing(Bar) And Views(View.Type, 0, 0) <> "ChildView" Then
             Dim c As Color = View.BackColor
-            Dim Workspace As MyWorkspace = Bar.Parent
             For Each Button As Button In Bar.Controls
                 Button.BackColor = grey3
                 Button.FlatAppearance.MouseOverBackColor = Blue2
@@ -403,7 +402,6 @@ Module ModViews
                         Value = GetEncrypted(Value)
                     End If
                 End If
-                Dim OldValue As String = GetKey(SettingName, "")
                 SetKey(SettingName, Value)
                 ' Option Compare Text makes these matches case-insensitive. Each listed setting
                 ' reapplies its add-on after the new value is stored.
@@ -814,19 +812,12 @@ Module ModViews
         Dim Control As Object = Nothing
         Dim Params As New List(Of SqlClient.SqlParameter)
 
-        Dim Title As String = Views(View.Type, 0, 0)
         Dim Target As String = Views(View.Type, 0, 3)
         ' Column 6 is written to the type column of a new row.
         Dim DefaultType As Integer = Views(View.Type, 0, 6)
 
         If GetConn() Then
             Control = View.Parent
-            Dim Type As Type = Control.GetType
-            If Type = GetType(MyView) Then
-                Control = CType(Control, MyView)
-            ElseIf Type = GetType(MyWorkspace) Then
-                Control = CType(Control, MyWorkspace)
-            End If
 
             For Each Item In View.DataControls
                 Dim FieldDescription As String = Item.Name
@@ -1008,7 +999,6 @@ Module ModViews
     End Sub
 
     Private Sub ViewDragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs)
-        Dim View As MyView = sender
         ' DragOver reruns this as the mouse moves. Only dragged grid rows are accepted.
         If e.Data.GetDataPresent(GetType(DataGridViewRow)) Then
             e.Effect = DragDropEffects.Copy
@@ -1018,7 +1008,6 @@ Module ModViews
     End Sub
 
     Public Sub ViewDragFeedback(sender As Object, e As System.Windows.Forms.GiveFeedbackEventArgs)
-        Dim View As MyView = sender
         ' With default cursors off, the drop cursor is shown only while a copy is allowed.
         e.UseDefaultCursors = False
         If e.Effect = DragDropEffects.Copy Then

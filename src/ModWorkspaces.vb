@@ -163,7 +163,7 @@ Module ModWorkspaces
                     If WorkspaceList.Controls.Count > 1 Then
                         Dim Close As MyButton = DirectCast(sender, MyButton)
                         If Not IsNothing(Close) Then
-                            ClosingWorkspace = DirectCast(Close.Workspace, MyWorkspace)
+                            ClosingWorkspace = Close.Workspace
                         End If
 
                         If IsNothing(ClosingWorkspace) Then
@@ -351,8 +351,6 @@ Module ModWorkspaces
         OpenBar.Padding = New Padding(20, 0, 0, 0)
         AddHandler OpenBar.Resize, AddressOf WorkspaceBarResize
 
-        Dim t As Long = OpenBar.Width
-
         Dim WorkspaceButton As MyButton
         Dim WorkspaceLabel As MyLabel
 
@@ -494,7 +492,6 @@ Module ModWorkspaces
                 LoadView(View)
                 For Each c As Control In View.Controls
                     If c.GetType Is GetType(MyGrid) Then
-                        Dim grid As MyGrid = DirectCast(c, MyGrid)
                         LoadGrid(DirectCast(c, MyGrid))
                     End If
                 Next
