@@ -205,8 +205,8 @@ Module ModApplication
     Public Function GetIdentifier() As String 'returns client identifer
 
         If GetConn() Then
-            Dim pPrimary = ""
-            Dim pSecondary = ""
+            Dim TrailingDigits = ""
+            Dim NextNumber = ""
             Dim cSQLString = "Select top 1 Number, setting1, setting2, setting3 From tblClients " &
                 "LEFT OUTER JOIN tblApplication On tblApplication.Id = 100000 " &
                 "order By tblClients.Number desc"
@@ -227,17 +227,17 @@ Module ModApplication
                     If IsNumeric(Mid(CurrentIdentifier, hold, 1)) = False Then
                         Exit For
                     Else
-                        pPrimary = Mid(CurrentIdentifier, hold, 1) & pPrimary
+                        TrailingDigits = Mid(CurrentIdentifier, hold, 1) & TrailingDigits
                     End If
                 Next
-                If pPrimary <> "" Then
-                    If IsNumeric(pPrimary) Then
-                        pSecondary = CInt(pPrimary) + 1
-                        pSecondary = Format(CInt(pSecondary), CountFormat)
+                If TrailingDigits <> "" Then
+                    If IsNumeric(TrailingDigits) Then
+                        NextNumber = CInt(TrailingDigits) + 1
+                        NextNumber = Format(CInt(NextNumber), CountFormat)
                     End If
                 Else
                     ' With no trailing digits the counter restarts at 1.
-                    pSecondary = Format(1, CountFormat)
+                    NextNumber = Format(1, CountFormat)
                 End If
                 Select Case YearFormat
                     Case "None"
@@ -254,7 +254,7 @@ Module ModApplication
                     Case Else
                         YearFormat = YearFormat & Delimiter
                 End Select
-                Identifier = YearFormat & pSecondary
+                Identifier = YearFormat & NextNumber
                 Return Identifier
             End If
         End If

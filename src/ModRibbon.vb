@@ -149,13 +149,13 @@ Module ModRibbon
         Dim iRibbonMargin As Integer = 0
         Dim iSmallCount As Integer = 0
         Dim iBottom As Integer = 1
-        Dim sCommand As String = ""
+        Dim sImage As String = ""
         Dim sGroup As String = ""
 
         Dim oRibbon As Panel
         Dim oGroup As New Label
         Dim oButton As MyButton, oCopy As MyButton
-        Dim oView As New MyView
+        Dim oSeparator As New MyView
 
         For iInitial = 0 To 3
 
@@ -200,11 +200,11 @@ Module ModRibbon
                         oGroup.BackColor = ModApplication.Blue4
                         oGroup.ForeColor = ModApplication.grey1
                         oRibbon.Controls.Add(oGroup)
-                        oView = New MyView
-                        oView.Size = New Size(1, 89)
-                        oView.Location = New Point(iX, 1)
-                        oView.BackColor = ModApplication.grey5
-                        oRibbon.Controls.Add(oView)
+                        oSeparator = New MyView
+                        oSeparator.Size = New Size(1, 89)
+                        oSeparator.Location = New Point(iX, 1)
+                        oSeparator.BackColor = ModApplication.grey5
+                        oRibbon.Controls.Add(oSeparator)
                         sGroup = ModApplication.Ribbons(iInitial, iIndex, 2)
 
                     End If
@@ -223,9 +223,9 @@ Module ModRibbon
                     oButton.AutoSize = True
                     oButton.AutoSizeMode = AutoSizeMode.GrowAndShrink
                     ' An empty image field falls back to the "noimage" resource.
-                    sCommand = PNZ(ModApplication.Ribbons(iInitial, iIndex, 1), "noimage")
+                    sImage = PNZ(ModApplication.Ribbons(iInitial, iIndex, 1), "noimage")
 
-                    If sCommand = "calendar1" Then oButton.Image = GetDateImage() Else oButton.Image = My.Resources.ResourceManager.GetObject(sCommand)
+                    If sImage = "calendar1" Then oButton.Image = GetDateImage() Else oButton.Image = My.Resources.ResourceManager.GetObject(sImage)
 
                     AddHandler oButton.Click, AddressOf ModButton.ButtonClick
                     AddHandler oButton.MouseLeave, AddressOf CloseRibbonHelp
@@ -306,7 +306,7 @@ Module ModRibbon
                         oGroup.Size = New Size(iRibbonMargin, 16)
                         ' The separator follows the last button drawn, so it ends up at the right
                         ' edge of its group.
-                        oView.Location = New Point(iX + 1, 1)
+                        oSeparator.Location = New Point(iX + 1, 1)
 
                     End If
 
@@ -318,7 +318,7 @@ Module ModRibbon
             ' The panel is shrunk to fit its content.
             oRibbon.Size = New Size(iX, 91)
             ' Only the separator after the last group is hidden.
-            oView.Visible = False
+            oSeparator.Visible = False
             If Not IsNothing(TemporaryPanel) Then TemporaryPanel.Dispose()
 
         Next

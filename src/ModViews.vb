@@ -220,26 +220,26 @@ Module ModViews
 
     Public Sub DrawViewBar(View As MyView, Bar As Integer)
         Dim w As Integer = 0
-        Dim bw As Integer = 120
+        Dim ButtonWidth As Integer = 120
 
-        Dim Bar2 As New FlowLayoutPanel
-        View.Parent.Controls.Add(Bar2)
-        Bar2.Name = "ViewBar"
-        Bar2.BackColor = grey1
-        Bar2.AutoSize = False
-        Bar2.AutoScroll = False
-        Bar2.WrapContents = False
-        Bar2.Size = New Size(900, 32)
-        Bar2.Location = New Point(View.Width - 920, 0)
-        Bar2.FlowDirection = FlowDirection.RightToLeft
-        Bar2.Padding = New Padding(0, 0, 0, 0)
+        Dim BarPanel As New FlowLayoutPanel
+        View.Parent.Controls.Add(BarPanel)
+        BarPanel.Name = "ViewBar"
+        BarPanel.BackColor = grey1
+        BarPanel.AutoSize = False
+        BarPanel.AutoScroll = False
+        BarPanel.WrapContents = False
+        BarPanel.Size = New Size(900, 32)
+        BarPanel.Location = New Point(View.Width - 920, 0)
+        BarPanel.FlowDirection = FlowDirection.RightToLeft
+        BarPanel.Padding = New Padding(0, 0, 0, 0)
 
         ' With RightToLeft flow the first button added sits at the right, so counting down from 20
         ' shows the slots in order 1 to 20 from left to right. Empty slots are skipped.
         For i As Integer = 20 To 1 Step -1
             If ViewBars(Bar, i, 0) <> "" Then
                 Dim B As New MyButton
-                Bar2.Controls.Add(B)
+                BarPanel.Controls.Add(B)
                 B.Text = Views(ViewBars(Bar, i, 0), 0, 1)
                 B.Name = ViewBars(Bar, i, 0)
                 B.Type = View.Type
@@ -248,7 +248,7 @@ Module ModViews
                 B.BackColor = grey3
                 B.ForeColor = grey9
                 B.Font = Segoe9
-                B.Size = New Drawing.Size(120, 25)
+                B.Size = New Drawing.Size(ButtonWidth, 25)
                 B.TextAlign = ContentAlignment.MiddleCenter
                 B.FlatStyle = FlatStyle.Flat
                 B.FlatAppearance.BorderSize = 0
@@ -259,20 +259,20 @@ Module ModViews
                 AddHandler B.Click, AddressOf ViewBarClick
                 ' Each button is counted as 120 px plus 2 px of spacing. Three buttons give w =
                 ' 366 and a bar 376 wide.
-                w = w + bw + 2
+                w = w + ButtonWidth + 2
             End If
         Next
-        Bar2.Size = New Size(w + 10, 32)
+        BarPanel.Size = New Size(w + 10, 32)
         ' A value of 0 in slot 0 docks the bar at the top left. Any other value right-aligns it 20
         ' px from the view's right edge, replacing the provisional 900 px placement above.
         If ViewBars(Bar, 0, 0) = 0 Then
-            Bar2.Location = New Point(0, 0)
-            Bar2.Anchor = AnchorStyles.Top Or AnchorStyles.Left
+            BarPanel.Location = New Point(0, 0)
+            BarPanel.Anchor = AnchorStyles.Top Or AnchorStyles.Left
         Else
-            Bar2.Location = New Point(View.Width - Bar2.Width - 20, 0)
-            Bar2.Anchor = AnchorStyles.Top Or AnchorStyles.Right
+            BarPanel.Location = New Point(View.Width - BarPanel.Width - 20, 0)
+            BarPanel.Anchor = AnchorStyles.Top Or AnchorStyles.Right
         End If
-        Bar2.BringToFront()
+        BarPanel.BringToFront()
     End Sub
 
     Public Sub SetViewBar(View As MyView)
@@ -539,49 +539,49 @@ Module ModViews
                 Dim Sql As String = GetViewSql(View)
                 Dim Cmd As New SqlClient.SqlCommand(Sql, AdoNet)
                 Try
-                    Using Ds As SqlClient.SqlDataReader = Cmd.ExecuteReader
+                    Using Reader As SqlClient.SqlDataReader = Cmd.ExecuteReader
                     Dim txt As String
                     ' Only the first row is used, matching the TOP 1 in GetViewSql.
-                    Ds.Read()
+                    Reader.Read()
 
-                    If Ds.HasRows Then
+                    If Reader.HasRows Then
 
                         ' When the row was found by keyid, this replaces the placeholder Id with
                         ' the row's real id.
-                        View.Id = Ds("id")
+                        View.Id = Reader("id")
 
                         Dim LblData As MyLabel = View.Controls("LabelRecordData")
-                        If Not IsNothing(LblData) And IsDate(Ds("Created")) Then
+                        If Not IsNothing(LblData) And IsDate(Reader("Created")) Then
                             ' "\a\t" escapes the letters, so the line reads "Created <date> at
                             ' <time> By <user> - Last Modified ...".
-                            txt = "Created " & Format(PDBNull(Ds("Created"), ""), DateFormat & " \a\t " & TimeFormat) & " By " & PDBNull(Ds("Createdby"), "") & " - "
-                            txt = txt & "Last Modified " & Format(PDBNull(Ds("Modified"), ""), DateFormat & " \a\t " & TimeFormat) & " By " & PDBNull(Ds("Modifiedby"), "")
+                            txt = "Created " & Format(PDBNull(Reader("Created"), ""), DateFormat & " \a\t " & TimeFormat) & " By " & PDBNull(Reader("Createdby"), "") & " - "
+                            txt = txt & "Last Modified " & Format(PDBNull(Reader("Modified"), ""), DateFormat & " \a\t " & TimeFormat) & " By " & PDBNull(Reader("Modifiedby"), "")
                             LblData.Text = txt
                         End If
 
                         ' The last four columns are Created, CreatedBy, Modified and ModifiedBy,
                         ' which GetViewSql always appends last. Id, keyID and Type are still
                         ' visited, but they are skipped unless a control has that name.
-                        For i As Integer = 0 To Ds.FieldCount - 4 'Don't include the audit fields
+                        For i As Integer = 0 To Reader.FieldCount - 4 'Don't include the audit fields
 
-                            ContentName = Ds.GetName(i)
+                            ContentName = Reader.GetName(i)
                             ' These column aliases set the window and workspace titles instead of
                             ' filling a control.
                             If ContentName = "DialogTitle" Then
 
-                                View.TopLevelControl.Text = Views(View.Type, 0, 1) & " - " & PDBNull(Ds(i), View.TopLevelControl.Text)
+                                View.TopLevelControl.Text = Views(View.Type, 0, 1) & " - " & PDBNull(Reader(i), View.TopLevelControl.Text)
 
                             ElseIf ContentName = "WorkspaceTitle" Then
 
-                                Label.Text = PDBNull(Ds(i), Label.Text)
+                                Label.Text = PDBNull(Reader(i), Label.Text)
 
                             Else
 
-                                Control = View.Controls(Ds.GetName(i))
+                                Control = View.Controls(Reader.GetName(i))
 
                                 If IsNothing(Control) = False Then
 
-                                    Content = PDBNull(Ds(i), Nothing)
+                                    Content = PDBNull(Reader(i), Nothing)
 
                                     If IsNothing(Content) = False Then
 
@@ -649,19 +649,19 @@ Module ModViews
                             Select Case Views(View.Type, i, 0)
                                 Case "FileBrowser"
                                 Case "MapBrowser"
-                                    Dim Mb As MyBrowser = View.Controls(Views(View.Type, i, 1))
+                                    Dim Browser As MyBrowser = View.Controls(Views(View.Type, i, 1))
                                     Dim Lat As String = View.Controls("GraveLongitude").Text
                                     Dim Lon As String = View.Controls("GraveLatitude").Text
                                     If Not IsNumeric(Lat) Or Not IsNumeric(Lon) Then
                                         Lat = 0
                                         Lon = 0
-                                        Mb.Visible = False
-                                        Mb.Url = Nothing
+                                        Browser.Visible = False
+                                        Browser.Url = Nothing
                                     End If
                             End Select
                         Next
 
-                        Ds.Close()
+                        Reader.Close()
                         View.Enabled = True
 
                     Else
@@ -942,16 +942,16 @@ Module ModViews
                             FieldDescription = s(2)
                             Dim Format As String = s(3)
 
-                            Dim Ijoin As String = Table & FieldName
+                            Dim JoinAlias As String = Table & FieldName
 
-                            Fields += Ijoin & "." & FieldDescription & " " & Format & ", "
+                            Fields += JoinAlias & "." & FieldDescription & " " & Format & ", "
                             ' For tblClients the joined rows point back to the client through
                             ' their KeyId. For other tables the main row's KeyId points to the
                             ' joined row's Id.
                             If dTable = "tblClients" Then
-                                Sql = "LEFT OUTER JOIN " & Table & " " & Ijoin & " On " & dTable & ".Id = " & Ijoin & ".KeyId And " & Ijoin & ".deleted = 0  And " & Ijoin & ".type = " & FieldName & " "
+                                Sql = "LEFT OUTER JOIN " & Table & " " & JoinAlias & " On " & dTable & ".Id = " & JoinAlias & ".KeyId And " & JoinAlias & ".deleted = 0  And " & JoinAlias & ".type = " & FieldName & " "
                             Else
-                                Sql = "LEFT OUTER JOIN " & Table & " " & Ijoin & " On " & dTable & ".KeyId = " & Ijoin & ".Id And " & Ijoin & ".deleted = 0  And " & Ijoin & ".type = " & FieldName & " "
+                                Sql = "LEFT OUTER JOIN " & Table & " " & JoinAlias & " On " & dTable & ".KeyId = " & JoinAlias & ".Id And " & JoinAlias & ".deleted = 0  And " & JoinAlias & ".type = " & FieldName & " "
                             End If
 
                             ' The same table and type always produce the same join text, so each

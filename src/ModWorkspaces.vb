@@ -13,7 +13,7 @@ Module ModWorkspaces
     Public Sub DrawWorkspace(Type As Integer, Id As Long, KeyId As Long)
 
         'Sets up a new workspace or brings an existing workspace with the same Id to the front
-        Dim main As MyWorkspace = FormWorkspaces.Controls("Workspaces").Controls("Background")
+        Dim Background As MyWorkspace = FormWorkspaces.Controls("Workspaces").Controls("Background")
         Dim Title As MyLabel
         Dim Detail As MyLabel
         ' Areas are named Type.Id, so a Type 3 record with Id 12 is "3.12". A missing name returns
@@ -22,7 +22,7 @@ Module ModWorkspaces
         Dim PreviousWorkspace As MyWorkspace
 
         'Make the background form visible
-        main.Visible = True
+        Background.Visible = True
 
         If IsNothing(Workspace) Then
 
